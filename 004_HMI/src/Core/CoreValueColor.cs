@@ -1,0 +1,158 @@
+using System.Drawing;
+
+namespace HMI.Core {
+    /// <summary>
+    /// Colour holder: either a solid 32-bit ARGB integer or a gradient with start point, optional
+    /// end point, colour stops and stop positions.
+    /// </summary>
+    public class CoreValueColor : CoreValue {
+        protected int _solidColor;
+        public HMI.Utils.GradientType GradientType;
+        public float[] GradientStart;
+        public float[] GradientEnd;
+        public int[] GradientColors;
+        public float[] GradientPositions;
+        public int SolidColor {
+            get { return _solidColor; }
+            // Setting a solid colour always clears any gradient type, so arithmetic on a gradient
+            // turns it solid.
+            set {
+                _solidColor = value;
+                GradientType = HMI.Utils.GradientType.None;
+                FireChanged();
+            }
+        }
+        public CoreValueColor(string name, string initialValue, CoreObject parent = null) : base(name, "Color", parent) {
+            // Text not starting with 0x or # is read as a gradient; when parsing returns false the
+            // colour falls back to opaque black.
+            if (!ParseColor(initialValue)) {
+                SolidColor = unchecked((int)0xff000000);
+            }
+        }
+        public override CoreValue Duplicate() {
+            // Copying goes through the text form, so a gradient is rebuilt by parsing its own
+            // output.
+            return new CoreValueColor(Name, ValueAsString(), null);
+        }
+
+        public bool IsGradient {
+            get { return GradientType != HMI.Utils.GradientType.None; }
+        }
+        public override string ValueAsString(bool localized = false) {
+            // Solid colours print as eight hex digits, e.g. opaque red gives 0xFFFF0000.
+            if (GradientType == HMI.Utils.GradientType.None)
+                return "0x" + SolidColor.ToString("X8");
+            string start;
+            string end;
+            if (GradientType == HMI.Utils.GradientType.Linear) {
+                start = "G";
+                // Only linear gradients write an end point, matching the extra token the parser
+                // reads for them.
+                end = GradientStart[0] + "," + GradientStart[1] + "|" +
+                          GradientEnd[0] + "," + GradientEnd[1] + "|";
+            } else if (GradientType == HMI.Utils.GradientType.Radial) {
+                start = "R";
+                end = GradientStart[0] + "," + GradientStart[1] + "|";
+            } else if (GradientType == HMI.Utils.GradientType.Angular) {
+                start = "A";
+                end = GradientStart[0] + "," + GradientStart[1] + "|";
+            } else {
+                return "<Invalid Color>";
+            }
+            string startends = start + ":" + end;
+            int i;
+            for (i = 0; i < GradientColors.Length; i++) {
+                if (i > 0)
+                    startends += ",";
+                startends += "0x" + GradientColors[i].ToString("X8");
+            }
+            startends += "|";
+            for (i = 0; i < GradientPositions.Length; i++) {
+                if (i > 0)
+                    startends += ",";
+                // Positions are written with a 0x prefix though they are floats.
+                startends += "0x" + GradientPositions[i];
+            }
+            return startends;
+        }
+        public override int ValueAsInt() { return SolidColor; }
+        public override long ValueAsLong() { return SolidColor; }
+        public override float ValueAsFloat() { return SolidColor; }
+        public override double ValueAsDouble() { return SolidColor; }
+        public override bool ValueAsBool() { return SolidColor != 0; }
+        /// <summary>
+        /// Malformed text, such as too few gradient tokens, throws inside ParseColor; the exception
+        /// is discarded here, leaving the value as it was before the failing step.
+        /// </summary>
+        public override void SetStringValue(string newValue) {
+            try {
+                ParseColor(newValue);
+            } catch (System.Exception) {
+            }
+        }
+        public override void SetIntValue(int newValue) { SolidColor = newValue; }
+        public override void SetLongValue(long newValue) { SolidColor = (int)newValue; }
+        public override void SetFloatValue(float newValue) { SolidColor = (int)newValue; }
+        public override void SetDoubleValue(double newValue) { SolidColor = (int)newValue; }
+        public override void SetBoolValue(bool newValue) { SolidColor = newValue ? unchecked((int)0xffffffff) : unchecked((int)0xff000000); }
+        public override void SetValue(IValue otherValue) { SolidColor = otherValue.ValueAsInt(); }
+        /// <summary>
+        /// Arithmetic acts on the packed ARGB integer, so adding 1 to 0xFF0000FF carries into the
+        /// green byte at the blue byte's limit.
+        /// </summary>
+        public override void Increment() { SolidColor += 1; }
+        public override void Decrement() { SolidColor -= 1; }
+        public override void AddInt(int amount) { SolidColor += amount; }
+        public override void AddLong(long amount) { SolidColor += (int)amount; }
+        public override void AddFloat(float amount) { SolidColor += (int)amount; }
+        public override void AddDouble(double amount) { SolidColor += (int)amount; }
+        public override void Add(IValue operand) { SolidColor += operand.ValueAsInt(); }
+        public override void Subtract(IValue operand) { SolidColor -= operand.ValueAsInt(); }
+        public override void SetTrue() { SolidColor = unchecked((int)0xffffffff); }
+        public override void SetFalse() { SolidColor = unchecked((int)0xff000000); }
+        /// <summary>
+        /// Only exactly 0 toggles to white; every other colour, white included, becomes opaque
+        /// black.
+        /// </summary>
+        public override void Toggle() { SolidColor = (SolidColor == 0) ? unchecked((int)0xffffffff) : unchecked((int)0xff000000); }
+        public override string DebugString() { return $"{Type} {Name} = {ValueAsString()}\n"; }
+        protected bool ParseColor(string colorStr) {
+            if (colorStr.StartsWith("0x")) {
+                // Convert.ToInt32 with base 16 accepts the 0x prefix; values up to FFFFFFFF wrap
+                // to negative ints.
+                SolidColor = System.Convert.ToInt32(colorStr, 16);
+                return true;
+            } else if (colorStr.StartsWith("#")) {
+                string tmp = colorStr.Substring(1);
+                SolidColor = System.Convert.ToInt32(tmp, 16);
+                return true;
+            } else {
+                if (colorStr.StartsWith("G:"))
+                    GradientType = HMI.Utils.GradientType.Linear;
+                else if (colorStr.StartsWith("R:"))
+                    GradientType = HMI.Utils.GradientType.Radial;
+                else if (colorStr.StartsWith("A:"))
+                    GradientType = HMI.Utils.GradientType.Angular;
+
+                // Strips the two-character type prefix; tokens follow as start|end (linear
+                // only)|colours|positions.
+                string gradientStr = colorStr.Substring(2);
+                string[] tokens = gradientStr.Split('|');
+                int i = 0;
+                GradientStart = Utils.Util.ParseFloatArray(tokens[i++]);
+                if (GradientType == HMI.Utils.GradientType.Linear) {
+                    GradientEnd = Utils.Util.ParseFloatArray(tokens[i++]);
+                } else {
+                    GradientEnd = null;
+                }
+                GradientColors = Utils.Util.ParseHexIntArray(tokens[i++]);
+                GradientPositions = Utils.Util.ParseFloatArray(tokens[i++]);
+                // Sets the field directly so the gradient type just parsed is not reset by the
+                // SolidColor setter.
+                _solidColor = 0;
+                FireChanged();
+                return true;
+            }
+        }
+    }
+}

@@ -1,0 +1,9 @@
+namespace HMI.Layouts
+{
+	public enum CircularVertAlign
+    {
+        Outer,
+        Center,
+        Inner
+    }
+}

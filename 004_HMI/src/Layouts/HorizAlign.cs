@@ -1,0 +1,9 @@
+namespace HMI.Layouts
+{
+    public enum HorizAlign
+    {
+        Left,
+        Center,
+        Right
+    }
+}

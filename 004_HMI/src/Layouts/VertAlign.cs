@@ -1,0 +1,9 @@
+namespace HMI.Layouts
+{
+    public enum VertAlign
+    {
+        Top,
+        Middle,
+        Bottom
+    }
+}
