@@ -112,6 +112,7 @@ catchException:
         ' The UI culture must be set before InitializeComponent so that the localized form
         ' resources load in the chosen language.
         On Error GoTo catchException
+        modLuLog.init()
         ' Set language
         setUICulture()
         ' creates all (possible) components

@@ -45,7 +45,7 @@ Module modLuRegAccess
     ''' <param name="language">one of the language IDs. else English will be assumed</param>
     Public Sub setApplicationLanguage(ByVal language As String)
         On Error GoTo ErrExit
-        Dim determinant As String = regRead(DETERMINANT)
+        Dim strDeterminant As String = regRead(DETERMINANT)
         Dim lcid As Integer
 
         ' The comparison is case-sensitive, so "de" or Nothing fall through to English.
@@ -69,7 +69,7 @@ Module modLuRegAccess
         ' Without a trailing backslash, RegWrite treats the last segment LCID as the value name
         ' under ...\Preferred. lcid is passed as text such as "1031".
         regWrite("HKEY_USERS\.DEFAULT\Software\Zallanex Electric\Zallanex Electric Software Update\" _
-                 & determinant & "\Language\Preferred\LCID", "Value", lcid, "REG_DWORD")
+                 & strDeterminant & "\Language\Preferred\LCID", "Value", lcid, "REG_DWORD")
 
         Exit Sub
 ErrExit:
@@ -84,11 +84,11 @@ ErrExit:
     ''' <returns>one of the above specified values. English, if the language cannot be defined</returns>
     Public Function getApplicationLanguage() As String
         On Error GoTo ErrExit
-        Dim determinant As String = regRead(DETERMINANT)
+        Dim strDeterminant As String = regRead(DETERMINANT)
         ' The DWORD comes back as a number and converts to decimal text, so 1031 becomes "1031",
         ' which the comparisons below match.
         Dim lcid As String = regRead("HKEY_USERS\.DEFAULT\Software\Zallanex Electric\Zallanex Electric Software Update\" _
-                                     & determinant & "\Language\Preferred\LCID")
+                                     & strDeterminant & "\Language\Preferred\LCID")
 
         If (ID_ENGLISH.ToString.Equals(lcid)) Then
             Return ID_STR_ENGLISH
