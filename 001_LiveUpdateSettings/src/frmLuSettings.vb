@@ -540,7 +540,7 @@ catchException:
         Me.OpenFileDialog1.Filter = LU_SETTINGS_FILENAME_FILTER
         If Me.OpenFileDialog1.ShowDialog() = DialogResult.OK Then
             Dim tmpString As String = OpenFileDialog1.FileName
-            splitFileName = tmpString.Split(New Char() {CType("\", Char)})
+            splitFileName = tmpString.Split(New Char() {CType("\", Char), Path.DirectorySeparatorChar})
             splitFileName.GetValue(splitFileName.Length - 1)
             XMLFilePath = baseDir & "\" & CStr(splitFileName.GetValue(splitFileName.Length - 1))
             If My.Computer.FileSystem.FileExists(XMLFilePath) Then
