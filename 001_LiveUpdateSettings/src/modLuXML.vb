@@ -55,6 +55,17 @@ ErrExit:
 ErrExit:
     End Function
 
+    ''' <summary>
+    ''' Afterwards the lists hold just the given product, as when the client is started by an
+    ''' application.
+    ''' </summary>
+    Public Sub setInvokingProduct(ByVal guid As String, ByVal version As String, ByVal name As String)
+        init()
+        pcList.Add(guid)
+        nameList.Add(name)
+        versionList.Add(version)
+    End Sub
+
 #End Region
 
 #Region "XML reader functions"

@@ -392,11 +392,11 @@ Error_Handler:
         EulaGeneralData.Add("Deutsch", EulaPath + "\\Language\\EULA_ger.html")
         EulaGeneralData.Add("Italiano", EulaPath + "\\Language\\EULA_ita.html")
         EulaGeneralData.Add("Español", EulaPath + "\\Language\\EULA_spa.html")
-        EulaGeneralData.Add(My.Resources.Chinois, EulaPath + "\\Language\\EULA_chi.html")
+        EulaGeneralData.Add(My.Resources.LiveUpdateClient.Chinois, EulaPath + "\\Language\\EULA_chi.html")
 
         EulaSpecificData.Add("Australia", EulaPath + "\\Country\\au.html")
         EulaSpecificData.Add("Deutschland", EulaPath + "\\Country\\de.html")
-        EulaSpecificData.Add(My.Resources.Chine, EulaPath + "\\Country\\cn.html")
+        EulaSpecificData.Add(My.Resources.LiveUpdateClient.Chine, EulaPath + "\\Country\\cn.html")
 
         liveUpdateSubKeyKey.Close()
 
@@ -657,7 +657,7 @@ Error_Handler:
 
             debug("loop " + iIndex.ToString + " checking product '" + productName + "'", strLocation)
 
-            uc = CType(modLuXML.getUpgradeCodeList.Item(iIndex), String)
+            uc = CType(modLuXML.getPcList.Item(iIndex), String)
 
             Dim bGetFromRegistry As Boolean = False
 
@@ -674,7 +674,7 @@ Error_Handler:
 
             version = versionFromAppRegistry
 
-            debug("upgradeCode: " + modLuXML.getUpgradeCodeList.Item(iIndex).ToString + " / version: " + version, strLocation)
+            debug("upgradeCode: " + modLuXML.getPcList.Item(iIndex).ToString + " / version: " + version, strLocation)
 
             detailInfo = String.Empty
             interimMsg = String.Empty
@@ -1240,29 +1240,29 @@ Error_Handler:
     Private Sub translateUI()
         On Error GoTo Error_Handler
 
-        btnMoreInfo.Text = My.Resources.strButtonMoreInfo
+        btnMoreInfo.Text = My.Resources.LiveUpdateClient.strButtonMoreInfo
 
-        txtRememberMe.Text = My.Resources.strButtonRememberMe
-        lblDays.Text = My.Resources.strLabelDays
+        txtRememberMe.Text = My.Resources.LiveUpdateClient.strButtonRememberMe
+        lblDays.Text = My.Resources.LiveUpdateClient.strLabelDays
 
-        btnAbout.Text = My.Resources.strButtonAbout
-        btnHelp.Text = My.Resources.strButtonHelp
-        btnSettings.Text = My.Resources.strButtonSettings
-        btnClose.Text = My.Resources.strButtonClose
-        btnCancel.Text = My.Resources.strCancel
-        txtNoNotificationFound.Text = My.Resources.strNoNotificationsFound
+        btnAbout.Text = My.Resources.LiveUpdateClient.strButtonAbout
+        btnHelp.Text = My.Resources.LiveUpdateClient.strButtonHelp
+        btnSettings.Text = My.Resources.LiveUpdateClient.strButtonSettings
+        btnClose.Text = My.Resources.LiveUpdateClient.strButtonClose
+        btnCancel.Text = My.Resources.LiveUpdateClient.strCancel
+        txtNoNotificationFound.Text = My.Resources.LiveUpdateClient.strNoNotificationsFound
 
         ' The leading spaces are needed because counts are joined directly to these texts. For
         ' example, "2" & LU_UPDATES & LU_UPDATE__AND_ & "1" & LU_UPDATE__INFORMATION.
-        LU_UPDATE = " " & My.Resources.strUpdate
-        LU_UPDATES = " " & My.Resources.strUpdates
-        LU_UPDATE__AND_ = " " & My.Resources.strAnd & " "
-        LU_UPDATE__INFORMATION = " " & My.Resources.strInformation
-        LU_UPDATE__INFORMATIONS = " " & My.Resources.strInformations
-        LU_ERROR_MSG = My.Resources.strError
-        LU_NO_CONNECTION_TO_THE_SERVER = My.Resources.strNoServerConnection
-        LU_SERACHING_FOR_NOTIFICATIONS = My.Resources.strSearchingForNotifications
-        LU_ONE_OF_SEVERAL = My.Resources.strOneOfSeveral
+        LU_UPDATE = " " & My.Resources.LiveUpdateClient.strUpdate
+        LU_UPDATES = " " & My.Resources.LiveUpdateClient.strUpdates
+        LU_UPDATE__AND_ = " " & My.Resources.LiveUpdateClient.strAnd & " "
+        LU_UPDATE__INFORMATION = " " & My.Resources.LiveUpdateClient.strInformation
+        LU_UPDATE__INFORMATIONS = " " & My.Resources.LiveUpdateClient.strInformations
+        LU_ERROR_MSG = My.Resources.LiveUpdateClient.strError
+        LU_NO_CONNECTION_TO_THE_SERVER = My.Resources.LiveUpdateClient.strNoServerConnection
+        LU_SERACHING_FOR_NOTIFICATIONS = My.Resources.LiveUpdateClient.strSearchingForNotifications
+        LU_ONE_OF_SEVERAL = My.Resources.LiveUpdateClient.strOneOfSeveral
 
         Exit Sub
 
@@ -1326,9 +1326,9 @@ Error_Handler:
 
         ' The singular label is used only for exactly one day.
         If DaysUpDown.Value = 1 Then
-            lblDays.Text = My.Resources.strLabelDay
+            lblDays.Text = My.Resources.LiveUpdateClient.strLabelDay
         Else
-            lblDays.Text = My.Resources.strLabelDays
+            lblDays.Text = My.Resources.LiveUpdateClient.strLabelDays
         End If
 
         Exit Sub

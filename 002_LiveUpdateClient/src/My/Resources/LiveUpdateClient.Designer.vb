@@ -51,6 +51,24 @@ Namespace My.Resources
         End Property
         
         '''<summary>
+        '''  Looks up a localized string similar to 中国.
+        '''</summary>
+        Friend Shared ReadOnly Property Chine() As String
+            Get
+                Return ResourceManager.GetString("Chine", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string similar to 中文.
+        '''</summary>
+        Friend Shared ReadOnly Property Chinois() As String
+            Get
+                Return ResourceManager.GetString("Chinois", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
         '''  Looks up a localized string similar to and.
         '''</summary>
         Friend Shared ReadOnly Property strAnd() As String
