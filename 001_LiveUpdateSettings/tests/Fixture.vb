@@ -29,11 +29,7 @@ Module Fixture
     ''' <summary>Answers a file dialog with the given file, any other dialog with other.</summary>
     Public Function ChooseFile(ByVal fileName As String, ByVal other As DialogResult) As Func(Of Form, DialogResult)
         Return Function(dialog)
-                   Dim all As List(Of Control) = dialog.Controls.Cast(Of Control).ToList()
-                   For i As Integer = 0 To Integer.MaxValue
-                       If i >= all.Count Then Exit For
-                       all.AddRange(all(i).Controls.Cast(Of Control))
-                   Next
+                   Dim all As List(Of Control) = AllControls(dialog)
                    If Not all.Any(Function(c) c.Text = "File name:") Then Return other
                    all.OfType(Of ComboBox).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = fileName
                    all.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
@@ -50,36 +46,6 @@ Module Fixture
         form.Show()
         Pump(100)
         Return form
-    End Function
-
-    Public Sub Pump(ByVal ms As Integer)
-        Dim until As Date = Date.Now.AddMilliseconds(ms)
-        Do
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop While Date.Now < until
-    End Sub
-
-    ''' <summary>
-    ''' Runs action; every other form that opens meanwhile is passed to answer (which may prepare
-    ''' it) and closed with the result it returns. Returns the texts of the forms it closed.
-    ''' </summary>
-    Public Function Answering(ByVal owner As Form, ByVal answer As Func(Of Form, DialogResult), ByVal action As Action) As List(Of String)
-        Dim seen As New List(Of String)
-        Dim timer As New Timer With {.Interval = 200}
-        AddHandler timer.Tick, Sub()
-                                   For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                       If open IsNot owner AndAlso open.Visible Then
-                                           seen.Add(open.Text & "|" & String.Join("|", open.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                                           Dim result As DialogResult = answer(open)
-                                           If result <> DialogResult.None Then open.DialogResult = result
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        action()
-        timer.Stop()
-        Return seen
     End Function
 
 End Module

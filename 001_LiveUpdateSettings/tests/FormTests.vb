@@ -47,8 +47,9 @@ Public Class FormTests
         form.iFrequenzPicker.Value = 3
         form.txtLogDirectory.Text = dir & "/other"
         form.chkBoxLogService.Checked = True
-        Dim seen As List(Of String) = Answering(form, Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
-        Assert.Equal({"LiveUpdate Settings|OK"}, seen)
+        Dim seen As List(Of String) = Answering(Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
+        Assert.Equal(1, seen.Count)
+        Assert.StartsWith("LiveUpdate Settings|Modified Settings need to be applied.", seen(0))
         Assert.True(form.IsDisposed)
         Assert.Equal("259200", Reg(LU_DATA & "RequestFrequence"))
         Assert.Equal(dir & "/other", Reg(LU_DATA & "LoggingDirectory"))
@@ -60,7 +61,7 @@ Public Class FormTests
         form = OpenForm()
         form.iFrequenzPicker.Value = 1
         form.txtConfigDir.Text = "elsewhere"
-        seen = Answering(form, Function(d) DialogResult.OK, Sub() form.btnCancel.PerformClick())
+        seen = Answering(Function(d) DialogResult.OK, Sub() form.btnCancel.PerformClick())
         Assert.Empty(seen)
         Assert.True(form.IsDisposed)
         Assert.Equal("259200", Reg(LU_DATA & "RequestFrequence"))
@@ -71,7 +72,7 @@ Public Class FormTests
     Public Sub UnchangedFrequencyIsWrittenWithoutTheMessage()
         Setup()
         Dim form As frmLuSettings = OpenForm()
-        Dim seen As List(Of String) = Answering(form, Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
+        Dim seen As List(Of String) = Answering(Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
         Assert.Empty(seen)
         Assert.Equal("172800", Reg(LU_DATA & "RequestFrequence"))
     End Sub
@@ -105,17 +106,17 @@ Public Class FormTests
         File.WriteAllText(dir & "/luSettings_new.xml", "<x><product pc=""{1}"" name=""New"" version=""1.0""/></x>")
         Using form As frmLuSettings = OpenForm()
             form.TabControl1.SelectedTab = form.TabPage2
-            Dim seen As List(Of String) = Answering(form, ChooseFile(dir & "/luSettings_new.xml", DialogResult.No), Sub() form.btnImport.PerformClick())
+            Dim seen As List(Of String) = Answering(ChooseFile(dir & "/luSettings_new.xml", DialogResult.No), Sub() form.btnImport.PerformClick())
             Assert.Single(seen)
             Assert.Equal({"New - version 1.0"}, form.lstSwUnderLUControll.Items.Cast(Of String))
 
             File.WriteAllText(dir & "/luSettings_new.xml", "<x><product pc=""{1}"" name=""Newer"" version=""2.0""/></x>")
-            seen = Answering(form, ChooseFile(dir & "/luSettings_new.xml", DialogResult.No), Sub() form.btnImport.PerformClick())
+            seen = Answering(ChooseFile(dir & "/luSettings_new.xml", DialogResult.No), Sub() form.btnImport.PerformClick())
             Assert.Equal(2, seen.Count)
-            Assert.StartsWith("LiveUpdate Settings", seen(1))
+            Assert.StartsWith("LiveUpdate Settings|The new operationframe-directory selected is not empty! Please clean it to get a correct operationframe! " & dir & "/cfg\luSettings_new.xml A Registry key", seen(1))
             Assert.Contains("1.0", File.ReadAllText(dir & "/cfg/luSettings_new.xml"))
 
-            Answering(form, ChooseFile(dir & "/luSettings_new.xml", DialogResult.Yes), Sub() form.btnImport.PerformClick())
+            Answering(ChooseFile(dir & "/luSettings_new.xml", DialogResult.Yes), Sub() form.btnImport.PerformClick())
             Assert.Equal({"Newer - version 2.0"}, form.lstSwUnderLUControll.Items.Cast(Of String))
         End Using
     End Sub
@@ -132,10 +133,10 @@ Public Class FormTests
                                                             form.FolderBrowserDialog3.SelectedPath = dir & "/l"
                                                             Return DialogResult.OK
                                                         End Function
-            Answering(form, choose, Sub() form.btnChooseConfigDirectory.PerformClick())
-            Answering(form, choose, Sub() form.btnChooseApplicationDirectory.PerformClick())
+            Answering(choose, Sub() form.btnChooseConfigDirectory.PerformClick())
+            Answering(choose, Sub() form.btnChooseApplicationDirectory.PerformClick())
             form.TabControl1.SelectedTab = form.TabPage3
-            Answering(form, choose, Sub() form.btnChooseLogDirectory.PerformClick())
+            Answering(choose, Sub() form.btnChooseLogDirectory.PerformClick())
             Assert.Equal(dir & "/c", form.txtConfigDir.Text)
             Assert.Equal(dir & "/a", form.txtApplicationDirectory.Text)
             Assert.Equal(dir & "/l", form.txtLogDirectory.Text)

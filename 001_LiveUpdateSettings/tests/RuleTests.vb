@@ -16,7 +16,7 @@ Public Class RuleTests
         Assert.Equal(unit, form.cmbFrequenzUnits.Text)
         Assert.Equal(CDec(number), form.iFrequenzPicker.Value)
         form.iFrequenzPicker.Value = chosen
-        Answering(form, Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
+        Answering(Function(d) DialogResult.OK, Sub() form.btnOK.PerformClick())
         Assert.Equal(written, Reg(LU_DATA & "RequestFrequence"))
     End Sub
 

@@ -5,7 +5,9 @@ Partial Class frmLuClient
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        cancelNotificationWindow()
+        ' Once only: under Mono, Application.Exit in cancelNotificationWindow closes and so disposes this form again.
+        Static isClosing As Boolean
+        If Not isClosing Then isClosing = True : cancelNotificationWindow()
 
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
