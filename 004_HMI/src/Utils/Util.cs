@@ -166,7 +166,7 @@ namespace HMI.Utils
 		}
 
 		/// <summary>
-		/// Only the fixed-size numeric types have a length. Raw, String and unknown types return 0.
+		/// Only the fixed-size numeric types have a length. STRING and unknown types return 0.
 		/// </summary>
 		public static int ByteLengthForDataType(DataType type)
 		{
@@ -179,8 +179,7 @@ namespace HMI.Utils
 				case DataType.UDINT:
 				case DataType.REAL:
 					return 4;
-				case DataType.Raw:
-				case DataType.String:
+				case DataType.STRING:
 				default:
 					return 0;
 			}

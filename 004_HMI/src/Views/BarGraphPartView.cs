@@ -203,15 +203,24 @@ namespace HMI.Views
 
 		public void OnValueChanged (object sender, EventArgs e)
 			{
-			double percent = 30;
+			// Without a Variable the bar stands at Min.
+			double percent = CalculatePercentFromValue(variable != null ? variable.ValueAsDouble() : minValue);
 			
 			UpdateMarker(percent);
 			UpdateBar(percent);
 			}
 
+		/// <summary>
+		/// The value's place within Min and Max, clamped to them, as 0 to 100.
+		/// </summary>
 		protected double CalculatePercentFromValue (double v)
 			{
-			double percent = 30;
+			if (v < minValue)
+				v = minValue;
+			if (v > maxValue)
+				v = maxValue;
+
+			double percent = (v - minValue) / (maxValue - minValue) * 100;
 
 			return percent;
 			}

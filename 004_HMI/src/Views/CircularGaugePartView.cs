@@ -362,8 +362,9 @@ namespace HMI.Views
 
 			areChildrenInitialized = true;
 
-			// Places the needle at mid-scale once the layout is done.
-			UpdateNeedle(50);
+			// Places the needle at the Variable's value, or at mid-scale without one, once the
+			// layout is done.
+			UpdateNeedle(variable != null ? CalculatePercentFromValue(variable.ValueAsDouble()) : 50);
 		}
 
 		protected virtual void UpdateNeedle(double percent)

@@ -14,6 +14,7 @@ namespace HMI.Views
     {
         protected double maxValue;
         protected double minValue;
+        protected CoreValue variable;
         protected bool showLabels;
         protected bool showScale;
         protected bool isClipMode;
@@ -45,6 +46,9 @@ namespace HMI.Views
                         break;
                     case "Min":
                         minValue = ((CoreValue)member).ValueAsDouble();
+                        break;
+                    case "Variable":
+                        variable = (CoreValue)member;
                         break;
                     case "ShowLabels":
                         showLabels = ((CoreValue)member).ValueAsBool();

@@ -129,6 +129,11 @@ namespace HMI.Views
                 temp[i] = MakeCGolorFromInt(coreValueColor.GradientColors[i]);
             Color[] grad = MakeCGColorArrayFromInts(coreValueColor.GradientColors);
 
+            StartPoint = new PointF(coreValueColor.GradientStart[0], coreValueColor.GradientStart[1]);
+            // Only a linear gradient has an end point, and so an angle.
+            if (coreValueColor.GradientEnd == null)
+                return grad;
+
             Angle = CalculateAngle(coreValueColor.GradientEnd[0], coreValueColor.GradientEnd[1],
                 coreValueColor.GradientStart[0], coreValueColor.GradientStart[1]);
 
@@ -137,7 +142,6 @@ namespace HMI.Views
                 Angle += 180;
             }
 
-            StartPoint = new PointF(coreValueColor.GradientStart[0], coreValueColor.GradientStart[1]);
             EndPoint = new PointF(coreValueColor.GradientEnd[0], coreValueColor.GradientEnd[1]);
             return grad;
         }
