@@ -19,12 +19,14 @@ namespace HMI.Tests
             return parts[partID];
         }
 
-        public static Bitmap Draw(DrawEngine engine, int partID, int width = 200, int height = 120)
+        public static Bitmap Draw(DrawEngine engine, int partID = 1, int width = 200, int height = 120)
         {
             Bitmap bitmap = new Bitmap(width, height);
             using (Graphics g = Graphics.FromImage(bitmap))
             {
                 g.Clear(Color.Black);
+                // DrawPart points the views at the part's image path first.
+                engine.GetPartImagePath(partID, out DrawEngine.currentPartImagePath);
                 DisplayObjectView view = ViewFactory.CreateViewForDisplayObject(Part(engine, partID), null);
                 view.BeforeDraw(g);
                 view.Draw(g);

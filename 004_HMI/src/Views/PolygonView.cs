@@ -52,8 +52,7 @@ namespace HMI.Views
             {
                 if (fillPaint != null)
                 {
-                    Pen fillPen = new Pen(fillPaint);
-                    g.DrawPolygon(fillPen, this.path.PathPoints);
+                    g.FillPolygon(fillPaint, this.path.PathPoints);
                 }
 
                 if (strokePaint != null)

@@ -1,0 +1,92 @@
+using System.Drawing;
+using FenriRa;
+using Xunit;
+using static HMI.Tests.Drawing;
+
+namespace HMI.Tests
+{
+    /// <summary>Each view type draws where its layout puts it, in its fill and stroke colours.</summary>
+    public class ViewTests
+    {
+        static string Fill(string color) => "<Color name=\"FillColor\">" + color + "</Color>";
+        static string Stroke(string color, int width) => "<Color name=\"StrokeColor\">" + color + "</Color><Float name=\"StrokeWidth\">" + width + "</Float>";
+        static string Float(string name, float value) => "<Float name=\"" + name + "\">" + value + "</Float>";
+        static string Points(string values) => "<Array name=\"Points\" of=\"Float\">" + values + "</Array>";
+
+        static readonly Color Black = Color.FromArgb(255, 0, 0, 0), Red = Color.FromArgb(255, 255, 0, 0),
+            Green = Color.FromArgb(255, 0, 255, 0), Blue = Color.FromArgb(255, 0, 0, 255), White = Color.FromArgb(255, 255, 255, 255);
+
+        [Fact]
+        public void ShapesDrawInTheirRectanglesInTheirColours()
+        {
+            Bitmap b = Draw(Load(PartXml(
+                Child("Rectangle", 0, 0, 40, 40, Fill("0xFFFF0000") + Stroke("0xFF0000FF", 4)) +
+                Child("Ellipse", 50, 0, 40, 40, Fill("0xFF00FF00")) +
+                Child("Line", 0, 0, 0, 0, Stroke("0xFF0000FF", 4) + Points("100,50,140,50")) +
+                Child("Polygon", 0, 0, 0, 0, Fill("0xFFFFFFFF") + Points("150,0,190,0,150,40")) +
+                Child("Pie", 100, 0, 40, 40, Fill("0xFF00FF00") + Float("StartAngle", 0) + Float("SweepAngle", 90)) +
+                Child("Sector", 0, 60, 40, 40, Fill("0xFFFF0000") + Float("StartAngle", 0) + Float("SweepAngle", 360) + Float("InnerRadius", 50)) +
+                Child("Arc", 50, 60, 40, 40, Stroke("0xFFFFFFFF", 4) + Float("StartAngle", 0) + Float("SweepAngle", 180)) +
+                Child("Shell", 100, 60, 40, 40, Fill("0xFF0000FF")))));
+            Assert.Equal(Red, b.GetPixel(20, 20));
+            Assert.Equal(Blue, b.GetPixel(1, 20));
+            Assert.Equal(Green, b.GetPixel(70, 20));
+            Assert.Equal(Black, b.GetPixel(52, 2));
+            Assert.Equal(Blue, b.GetPixel(120, 50));
+            Assert.Equal(White, b.GetPixel(155, 5));
+            Assert.Equal(Black, b.GetPixel(185, 35));
+            Assert.Equal(Green, b.GetPixel(125, 25));
+            Assert.Equal(Black, b.GetPixel(115, 15));
+            Assert.Equal(Red, b.GetPixel(35, 80));
+            Assert.Equal(Black, b.GetPixel(20, 80));
+            Assert.Equal(White, b.GetPixel(70, 99));
+            Assert.Equal(Black, b.GetPixel(70, 61));
+            Assert.Equal(Blue, b.GetPixel(120, 80));
+        }
+
+        [Fact]
+        public void NestedGroupsPlaceTheirChildrenByTheirLayoutStrings()
+        {
+            string layout(string x, string y, string w, string h) =>
+                "<StandardLayoutParams name=\"LayoutParams\"><String name=\"X\">" + x + "</String><String name=\"Y\">" + y + "</String>" +
+                "<String name=\"Width\">" + w + "</String><String name=\"Height\">" + h + "</String></StandardLayoutParams>";
+            string rect(string color, string placed) => "<Rectangle>" + Fill(color) + placed + "</Rectangle>";
+            Bitmap b = Draw(Load(PartXml(
+                Child("Group", 20, 20, 160, 80, "<Array name=\"Children\">" +
+                    rect("0xFFFF0000", layout("R", "T", "50%", "50%")) +
+                    rect("0xFF00FF00", layout("L10", "B", "20", "25%+10")) +
+                    "<Group>" + layout("C", "M", "40", "40") + "<Array name=\"Children\">" + rect("0xFF0000FF", layout("C", "M", "50%", "50%")) + "</Array></Group>" +
+                    "</Array>"))));
+            Assert.Equal(Red, b.GetPixel(170, 30));
+            Assert.Equal(Black, b.GetPixel(90, 30));
+            Assert.Equal(Green, b.GetPixel(35, 95));
+            Assert.Equal(Black, b.GetPixel(35, 65));
+            Assert.Equal(Blue, b.GetPixel(100, 60));
+            Assert.Equal(Black, b.GetPixel(100 - 15, 60));
+        }
+
+        [Fact]
+        public void TextDrawsItsValueInItsFillColour()
+        {
+            Bitmap b = Draw(Load(PartXml(Child("Text", 0, 0, 200, 120,
+                "<String name=\"Value\">MMMM</String><String name=\"Font\">Arial</String>" + Float("TextSize", 60) + Fill("0xFFFF0000")))));
+            int red = 0;
+            for (int x = 0; x < 200; x++)
+                for (int y = 0; y < 120; y++)
+                    if (b.GetPixel(x, y) == Red) red++;
+            Assert.InRange(red, 500, 20000);
+        }
+
+        [Fact]
+        public void GradientsRunFromTheirStartToTheirEnd()
+        {
+            Bitmap b = Draw(Load(PartXml(
+                Child("Rectangle", 0, 0, 100, 50, Fill("G:0,0|1,0|0xFFFF0000,0xFF0000FF|0,1")) +
+                Child("Ellipse", 100, 0, 100, 100, Fill("R:0.5,0.5|0xFFFFFFFF,0xFF000000|0,1")))));
+            Assert.True(b.GetPixel(2, 25).R > 240 && b.GetPixel(2, 25).B < 15);
+            Assert.True(b.GetPixel(97, 25).B > 240 && b.GetPixel(97, 25).R < 15);
+            Assert.True(b.GetPixel(150, 50).R > 240);
+            Assert.True(b.GetPixel(150, 5).R < 60);
+        }
+    }
+}
