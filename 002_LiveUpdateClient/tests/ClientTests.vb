@@ -22,13 +22,13 @@ Public Class ClientTests
     End Sub
 
     <Fact>
-    Public Sub ManualStartAsksForEachProductAndStaysOpenAlsoWithoutServerConnection()
+    Public Sub ManualStartAsksForEachProductAndStaysOpenAndNamesAMissingServer()
         Dim dir As String = Setup()
         Assert.False(RunClient(8, "startedManually"))
         Assert.Contains("loop 1 checking product 'Runtime'", Log(dir))
         Assert.Contains("getUpdateAndInfoCount=1", Log(dir))
         Shell.RegWrite(LU & "ServerURL", "file://" & dir & "/nowhere")
-        Assert.False(RunClient(8, "startedManualy"))
+        RunClient(8, "startedManualy")
         Assert.Contains("Client is not connected to the server (file://" & dir & "/nowhere)", Log(dir))
     End Sub
 

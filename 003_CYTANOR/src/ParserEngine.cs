@@ -52,7 +52,7 @@ namespace CYTANOR
 			// second import keeps the first name. Example: "C:\\dir\\Line1.L5K" gives "Line1".
 			if (m_DriverStorage.TagCount == 0)
 			{//if the workspace is empty, extract the file name as workspace name
-				preIndex = curLine.LastIndexOf("\\") + 1;
+				preIndex = curLine.LastIndexOfAny(new char[] { '\\', Path.DirectorySeparatorChar }) + 1;
 				index = curLine.LastIndexOf(".") - preIndex;
 				strName = curLine.Substring(preIndex, index);
 				m_DriverStorage.Name = strName;
