@@ -5,7 +5,7 @@ using static HMI.Tests.Drawing;
 
 namespace HMI.Tests
 {
-    /// <summary>The bar graph follows its Variable.</summary>
+    /// <summary>The bar graph and the gauge follow their Variable.</summary>
     public class PartViewTests
     {
         static readonly Color Black = Color.FromArgb(255, 0, 0, 0), Red = Color.FromArgb(255, 255, 0, 0);
@@ -34,6 +34,25 @@ namespace HMI.Tests
             Assert.Equal(Black, b.GetPixel(60, 20));
             Assert.True(engine.PartPropertyChange(1, "Children[0].Variable", "500"));
             Assert.Equal(Red, Draw(engine).GetPixel(198, 20));
+        }
+
+        static string Gauge(string variable) => PartXml(Child("CircularGaugePart", 0, 0, 200, 120,
+            "<Float name=\"RotationAngle\">0</Float><Float name=\"SweepAngle\">180</Float>" +
+            "<Double name=\"Min\">0</Double><Double name=\"Max\">100</Double><Double name=\"Variable\">" + variable + "</Double>" +
+            "<Array name=\"Children\"><Group name=\"Scale\"><Float name=\"X\">0</Float></Group><Group name=\"Labels\"><Float name=\"X\">0</Float></Group>" +
+            "<Rectangle name=\"Needle\"><Float name=\"X\">40</Float><Float name=\"Y\">58</Float><Float name=\"Width\">120</Float><Float name=\"Height\">4</Float><Float name=\"Rotation\">0</Float>" +
+            "<Color name=\"FillColor\">0xFFFF0000</Color></Rectangle></Array><String name=\"NeedleViewPath\">Needle</String>" +
+            "<Ref name=\"ScalePath\">#Part:Children[0]</Ref><Ref name=\"LabelsPath\">#Part:Children[1]</Ref><Ref name=\"NeedlePath\">#Part:Children[2]</Ref>"));
+
+        [Fact]
+        public void GaugeNeedleTurnsWithItsVariable()
+        {
+            Bitmap low = Draw(Load(Gauge("0")));
+            Bitmap middle = Draw(Load(Gauge("50")));
+            Assert.Equal(Red, low.GetPixel(150, 60));
+            Assert.Equal(Black, low.GetPixel(100, 20));
+            Assert.Equal(Black, middle.GetPixel(150, 60));
+            Assert.Equal(Red, middle.GetPixel(100, 20));
         }
     }
 }
