@@ -13,7 +13,7 @@ Public Class ClientTests
             Assert.Equal("1 Update and 1 Information" & Environment.NewLine & "Fixes for the editor." & Environment.NewLine & "Training dates.",
                          client.ListBoxToolTip.GetToolTip(client.lstboxMessages))
             client.lstboxMessages.SelectedIndex = 1
-            Assert.Equal("1 Information" & Environment.NewLine & "Known issues.", client.ListBoxToolTip.GetToolTip(client.lstboxMessages))
+            Assert.Equal("2 Informations" & Environment.NewLine & "Known issues." & Environment.NewLine & "Questions.", client.ListBoxToolTip.GetToolTip(client.lstboxMessages))
             Assert.Equal("Zallanex Electric Software Update", client.Text)
         End Using
         Assert.Contains("LiveUpdate-Client started...", Log(dir))
@@ -26,7 +26,7 @@ Public Class ClientTests
         Dim dir As String = Setup()
         Assert.False(RunClient(8, "startedManually"))
         Assert.Contains("loop 1 checking product 'Runtime'", Log(dir))
-        Assert.Contains("getUpdateAndInfoCount=1", Log(dir))
+        Assert.Contains("getUpdateAndInfoCount=2", Log(dir))
         Shell.RegWrite(LU & "ServerURL", "file://" & dir & "/nowhere")
         RunClient(8, "startedManualy")
         Assert.Contains("Client is not connected to the server (file://" & dir & "/nowhere)", Log(dir))
@@ -157,6 +157,17 @@ Public Class ClientTests
             Pump(1500)
             Assert.StartsWith("fr", Threading.Thread.CurrentThread.CurrentUICulture.Name)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub AMissingRegistryValueReadsEmptyAndTryRegReadSaysSo()
+        Setup()
+        Dim found As Boolean = True
+        Assert.Equal("", modLuRegAccess.tryRegRead(LU & "NoSuchValue", found))
+        Assert.False(found)
+        Assert.Equal("", modLuRegAccess.regRead("HKEY_LOCAL_MACHINE\SOFTWARE\NoSuchKey\Value"))
+        Assert.Equal("01.00", modLuRegAccess.tryRegRead(LU & "determinant", found))
+        Assert.True(found)
     End Sub
 
 End Class

@@ -29,6 +29,7 @@ Module Fixture
             "<notification type=""update"" hidden=""1"" name=""Designer"" text=""Internal"" url=""http://127.0.0.1/i"">Not for customers.</notification>" &
             "</version></product><product code=""" & RUNTIME & """><version number=""5.4.3"">" &
             "<notification type=""info"" hidden=""0"" name=""Runtime"" text=""Runtime notes"" url=""http://127.0.0.1/r"">Known issues.</notification>" &
+            "<notification type=""info"" hidden=""0"" name=""Runtime"" text=""Runtime FAQ"" url=""http://127.0.0.1/f"">Questions.</notification>" &
             "</version></product></server>")
         Shell.RegWrite("HKEY_LOCAL_MACHINE\SOFTWARE\Demo\Runtime\Version", "5.4.3")
         Shell.RegWrite(LU & "XMLConfigDirectory", dir & "/cfg")

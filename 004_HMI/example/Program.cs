@@ -14,8 +14,8 @@ class Program
             return 2;
         }
         string path = args[0];
-        string property = args.Length > 2 ? args[1] : "Children[1].Value";
-        string value = args.Length > 2 ? args[2] : "Changed";
+        string property = args.Length > 2 ? args[1] : "Children[5].Variable";
+        string value = args.Length > 2 ? args[2] : "30";
         DrawEngine engine = new DrawEngine();
         string imagePath = Path.GetDirectoryName(Path.GetFullPath(path));
 

@@ -63,5 +63,19 @@ namespace HMI.Tests
             engine.ForceMemoryCollection();
             Assert.False(engine.DoesPartExist(3));
         }
+
+        [Fact]
+        public void TheExamplePartDrawsAndItsBarFollowsItsVariable()
+        {
+            string dir = Path.GetDirectoryName(typeof(EngineTests).Assembly.Location);
+            DrawEngine engine = Load(File.ReadAllText(Path.Combine(dir, "demo.xml")), 1, dir);
+            Bitmap b = Draw(engine, 1, 400, 300);
+            Assert.Equal("75", ((HMI.Core.CoreValue)Part(engine, 1).FindObject("Children[7].Value")).ValueAsString());
+            Assert.Equal(Color.FromArgb(255, 0, 0xC0, 0), b.GetPixel(320, 75));
+            Assert.True(engine.PartPropertyChange(1, "Children[5].Variable", "30"));
+            b = Draw(engine, 1, 400, 300);
+            Assert.NotEqual(Color.FromArgb(255, 0, 0xC0, 0), b.GetPixel(320, 75));
+            Assert.Equal(Color.FromArgb(255, 0, 0xC0, 0), b.GetPixel(240, 75));
+        }
     }
 }

@@ -88,5 +88,44 @@ namespace HMI.Tests
             Assert.True(b.GetPixel(150, 50).R > 240);
             Assert.True(b.GetPixel(150, 5).R < 60);
         }
+
+        static int Count(Bitmap b, Rectangle area, Color color)
+        {
+            int n = 0;
+            for (int x = area.Left; x < area.Right; x++)
+                for (int y = area.Top; y < area.Bottom; y++)
+                    if (b.GetPixel(x, y) == color) n++;
+            return n;
+        }
+
+        [Fact]
+        public void CurvesScalesLabelsSelectorsAndSwitchesDrawInTheirColours()
+        {
+            string text = "<String name=\"Font\">Arial</String>" + Float("TextSize", 20) + Fill("0xFFFFFFFF");
+            Bitmap b = Draw(Load(PartXml(
+                Child("PolyLine", 0, 0, 0, 0, Stroke("0xFFFF0000", 3) + Points("2,2,38,2,38,38")) +
+                Child("BezierCurve", 0, 0, 0, 0, Stroke("0xFF00FF00", 3) + Points("50,20,60,0,80,40,90,20")) +
+                Child("LinearScale", 100, 0, 100, 20, "<String name=\"Orientation\">Horizontal</String><Int name=\"MajorTickDivisions\">4</Int>" +
+                    Float("MajorTickStrokeWidth", 4) + "<Color name=\"MajorTickStrokeColor\">0xFF0000FF</Color><Int name=\"MinorTickDivisions\">0</Int>") +
+                Child("CircularScale", 0, 50, 60, 60, Float("RotationAngle", 0) + Float("SweepAngle", 360) + Float("InnerRadius", 50) + Float("OuterRadius", 100) +
+                    "<Int name=\"MajorTickDivisions\">4</Int>" + Float("MajorTickStrokeWidth", 4) + "<Color name=\"MajorTickStrokeColor\">0xFFFF0000</Color>" +
+                    "<Int name=\"MinorTickDivisions\">1</Int>" + Float("MinorTickStrokeWidth", 1) + "<Color name=\"MinorTickStrokeColor\">0xFFFF0000</Color>") +
+                Child("LinearScaleLabels", 100, 30, 100, 30, "<String name=\"Orientation\">Horizontal</String><Int name=\"NumLabels\">3</Int>" +
+                    Float("MinValue", 0) + Float("MaxValue", 100) + text) +
+                Child("Selector", 70, 70, 20, 20, "<Int name=\"SelectedIndex\">1</Int><Array name=\"Selections\">" +
+                    Child("Rectangle", 0, 0, 20, 20, Fill("0xFFFF0000")) + Child("Rectangle", 0, 0, 20, 20, Fill("0xFF00FF00")) + "</Array>") +
+                Child("SwitchPart", 100, 70, 40, 40, "<Array name=\"Children\">" + Child("Rectangle", 0, 0, 40, 40, Fill("0xFF0000FF")) + "</Array>"))));
+            Assert.Equal(Red, b.GetPixel(20, 2));
+            Assert.Equal(Red, b.GetPixel(38, 20));
+            Assert.Equal(Black, b.GetPixel(20, 20));
+            Assert.True(Count(b, new Rectangle(50, 0, 41, 40), Green) > 30);
+            Assert.Equal(Blue, b.GetPixel(150, 10));
+            Assert.Equal(Black, b.GetPixel(137, 10));
+            Assert.Equal(Red, b.GetPixel(56, 80));
+            Assert.Equal(Black, b.GetPixel(30, 80));
+            Assert.True(Count(b, new Rectangle(100, 30, 100, 30), White) > 20);
+            Assert.Equal(Green, b.GetPixel(80, 80));
+            Assert.Equal(Blue, b.GetPixel(120, 90));
+        }
     }
 }
