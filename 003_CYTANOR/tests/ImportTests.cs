@@ -95,11 +95,13 @@ namespace CYTANOR.Tests
         [InlineData("14.01", 15)]
         [InlineData("16.03", 16)]
         [InlineData("20.01", 19)]
-        public void TheFirstFileSetsThePlcVersionWithin13To19(string version, int expected)
+        public void TheFirstFileSetsThePlcVersionWithin13To19AndTheName(string version, int expected)
         {
             string text = File.ReadAllText(Plant);
-            DriverStorage storage = Import(Write(text.Replace("v17.01", "v" + version)), Plant);
+            string first = Write(text.Replace("v17.01", "v" + version));
+            DriverStorage storage = Import(first, Plant);
             Assert.Equal(expected, storage.PLCVersion);
+            Assert.Equal(Path.GetFileNameWithoutExtension(first), storage.Name);
         }
     }
 }
