@@ -184,17 +184,15 @@ namespace HMI.Views
         /// </summary>
         private static ColorBlend MakeBlend(Color[] colors, float[] positions)
         {
+            // A single colour runs from one end to the other.
+            if (colors.Length == 1)
+                colors = new[] { colors[0], colors[0] };
             ColorBlend blend = new ColorBlend(colors.Length);
             blend.Colors = (Color[])colors.Clone();
-            bool valid = positions != null && positions.Length == colors.Length && colors.Length > 1
+            bool valid = positions != null && positions.Length == colors.Length
                 && positions[0] == 0 && positions[positions.Length - 1] == 1;
             for (int i = 0; i < colors.Length; i++)
-                blend.Positions[i] = valid ? positions[i] : (colors.Length == 1 ? 0 : (float)i / (colors.Length - 1));
-            if (colors.Length == 1)
-            {
-                blend.Colors = new[] { colors[0], colors[0] };
-                blend.Positions = new[] { 0f, 1f };
-            }
+                blend.Positions[i] = valid ? positions[i] : (float)i / (colors.Length - 1);
             return blend;
         }
     }
