@@ -27,9 +27,14 @@ class Program
                 Console.WriteLine("    " + member.Name + " : " + storage.GetDataType((int)member.DataType).Name + (member.ArrayDim != 0 ? "[" + member.ArrayDim + "]" : "")
                     + (member.Comment != null ? " \"" + member.Comment.Replace("\n", "\\n") + "\"" : ""));
         }
-        foreach (TagEntry tag in storage.Tags)
+        ArrayList keys;
+        storage.GetTagNames(out keys);
+        foreach (string key in keys ?? new ArrayList())
+        {
+            TagEntry tag = storage.GetTag(key);
             Console.WriteLine("TAG " + tag.ScopeIndex + " " + tag.NameWithArray + " : " + storage.GetDataType(tag.DataType).Name + (tag.IsAlias ? " (alias)" : "")
                 + (tag.Comment != null ? " " + string.Join(" | ", tag.Comment.ToArray()).Replace("\n", "\\n") : ""));
+        }
         int index = 1;
         foreach (Scope scope in storage.ScopeList)
             foreach (string name in scope.Names)

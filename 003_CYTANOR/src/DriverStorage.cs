@@ -114,9 +114,6 @@ namespace CYTANOR
 					member.ArrayDim = uint.Parse(type.Substring(open + 1, type.Length - open - 2));
 					type = type.Substring(0, open);
 				}
-				// A type may hold itself only once it is defined, so its own name counts as known.
-				if (type == entry.Name && !dataTypeIndex.ContainsKey(type))
-					return DATATYPE_ERR.ERR_SUB_DT;
 				uint typeIndex;
 				if (!ConfirmDataType(type, out typeIndex))
 					return DATATYPE_ERR.ERR_SUB_DT;
@@ -155,7 +152,7 @@ namespace CYTANOR
 			int index;
 			if (!dataTypeIndex.TryGetValue(dtName, out index))
 				return;
-			foreach (DataTypeEntry entry in dataTypes.ToArray())
+			foreach (DataTypeEntry entry in dataTypes)
 			{
 				if (oldDTNames != null && !oldDTNames.Contains(entry.Name))
 					continue;
@@ -213,8 +210,6 @@ namespace CYTANOR
 			for (int i = 0; i < tags.Count; i++)
 				tagIndex[Key(tags[i].ScopeIndex, tags[i].Name)] = i;
 		}
-
-		public TagEntry[] Tags { get { return tags.ToArray(); } }
 
 		/// <summary>
 		/// The type an alias of baseTag takes: the tag's (with its dimensions), a member's after
