@@ -1169,7 +1169,7 @@ Error_Handler:
         Try
             Dim myASPNETProcess As System.Diagnostics.Process
 
-            myASPNETProcess = System.Diagnostics.Process.Start(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory") + "\luSettings\LiveUpdateSettings.exe")
+            myASPNETProcess = System.Diagnostics.Process.Start(IO.Path.Combine(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory"), "luSettings", "LiveUpdateSettings.exe"))
 
         Catch ex As ApplicationException
 
@@ -1243,7 +1243,7 @@ Error_Handler:
         btnMoreInfo.Text = My.Resources.LiveUpdateClient.strButtonMoreInfo
 
         txtRememberMe.Text = My.Resources.LiveUpdateClient.strButtonRememberMe
-        lblDays.Text = My.Resources.LiveUpdateClient.strLabelDays
+        lblDays.Text = String.Format(My.Resources.LiveUpdateClient.strLabelDays, DaysUpDown.Value)
 
         btnAbout.Text = My.Resources.LiveUpdateClient.strButtonAbout
         btnHelp.Text = My.Resources.LiveUpdateClient.strButtonHelp
@@ -1328,7 +1328,7 @@ Error_Handler:
         If DaysUpDown.Value = 1 Then
             lblDays.Text = My.Resources.LiveUpdateClient.strLabelDay
         Else
-            lblDays.Text = My.Resources.LiveUpdateClient.strLabelDays
+            lblDays.Text = String.Format(My.Resources.LiveUpdateClient.strLabelDays, DaysUpDown.Value)
         End If
 
         Exit Sub

@@ -125,7 +125,11 @@ Public Class ClientTests
         Assert.Contains("cancelNotificationWindow >    LiveUpdate client will be closed...", Log(dir))
         Assert.DoesNotContain("cancelNotificationWindow >     ---- ERROR", Log(dir))
         Dim client As frmLuClient = OpenClient()
+        Assert.Equal("3 days available", client.lblDays.Text)
+        client.DaysUpDown.Value = 1
+        Assert.Equal("Day available", client.lblDays.Text)
         client.DaysUpDown.Value = 2
+        Assert.Equal("2 days available", client.lblDays.Text)
         client.btnClose.PerformClick()
         Assert.InRange(Date.Parse(modLuRegAccess.regRead(LU & "ApplicationData\AriseTime")), Date.Now.AddDays(2).AddMinutes(-1), Date.Now.AddDays(2))
         Assert.Contains("closeNotificationWindow >    LiveUpdate client will be closed...", Log(dir))

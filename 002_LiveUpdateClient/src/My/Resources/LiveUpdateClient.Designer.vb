@@ -204,7 +204,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to of.
+        '''  Looks up a localized string similar to {0} of {1}.
         '''</summary>
         Friend Shared ReadOnly Property strOneOfSeveral() As String
             Get

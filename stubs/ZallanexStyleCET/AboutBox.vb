@@ -1,3 +1,5 @@
+' Stand-in for the maker's about-dialog library ZallanexStyleCET, which is not to be had here.
+' Only what the LiveUpdate client calls: AboutBox.InitData and ButtonStatus.CLOSE_AND_EULA.
 Imports System.Collections.Generic
 
 Namespace Global.ZallanexStyleCET
