@@ -8,8 +8,8 @@ using HMI.Views;
 namespace HMI.Tests
 {
     /// <summary>
-    /// Draws a part of a DrawEngine as DrawPart does (view tree, BeforeDraw, Draw, AfterDraw), on
-    /// the Graphics of a bitmap instead of a device context.
+    /// Draws a part of a DrawEngine as DrawPart does (its cached view tree, BeforeDraw, Draw,
+    /// AfterDraw), on the Graphics of a bitmap instead of a device context.
     /// </summary>
     static class Drawing
     {
@@ -27,7 +27,9 @@ namespace HMI.Tests
                 g.Clear(Color.Black);
                 // DrawPart points the views at the part's image path first.
                 engine.GetPartImagePath(partID, out DrawEngine.currentPartImagePath);
-                DisplayObjectView view = ViewFactory.CreateViewForDisplayObject(Part(engine, partID), null);
+                var views = (Dictionary<int, DisplayObjectView>)typeof(DrawEngine).GetField("partViewDictionary", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(engine);
+                if (!views.TryGetValue(partID, out DisplayObjectView view))
+                    views.Add(partID, view = ViewFactory.CreateViewForDisplayObject(Part(engine, partID), null));
                 view.BeforeDraw(g);
                 view.Draw(g);
                 view.AfterDraw(g);

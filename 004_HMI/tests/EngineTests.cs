@@ -65,6 +65,16 @@ namespace HMI.Tests
         }
 
         [Fact]
+        public void AfterForceMemoryCollectionAPartUnderAnIdUsedBeforeIsDrawnAnew()
+        {
+            DrawEngine engine = Load(PartXml(Child("Rectangle", 0, 0, 50, 50, Red)));
+            Assert.Equal(Color.FromArgb(255, 255, 0, 0), Draw(engine).GetPixel(20, 20));
+            engine.ForceMemoryCollection();
+            Assert.True(engine.CreatePartFromXML(1, "new", PartXml(Child("Rectangle", 0, 0, 50, 50, "<Color name=\"FillColor\">0xFF00FF00</Color>")), ""));
+            Assert.Equal(Color.FromArgb(255, 0, 255, 0), Draw(engine).GetPixel(20, 20));
+        }
+
+        [Fact]
         public void TheExamplePartDrawsAndItsBarFollowsItsVariable()
         {
             string dir = Path.GetDirectoryName(typeof(EngineTests).Assembly.Location);

@@ -5,26 +5,26 @@ using static HMI.Tests.Drawing;
 
 namespace HMI.Tests
 {
-    /// <summary>The bar graph and the gauge follow their Variable.</summary>
+    /// <summary>The bar graph and the gauge follow their Variable, and stand as without one when it holds no number.</summary>
     public class PartViewTests
     {
-        static readonly Color Black = Color.FromArgb(255, 0, 0, 0), Red = Color.FromArgb(255, 255, 0, 0);
+        static readonly Color Black = Color.FromArgb(255, 0, 0, 0), Red = Color.FromArgb(255, 255, 0, 0), Blue = Color.FromArgb(255, 0, 0, 255);
 
         const string Fills = "<StandardLayoutParams name=\"LayoutParams\"><String name=\"X\">L</String><String name=\"Y\">T</String>" +
             "<String name=\"Width\">100%</String><String name=\"Height\">100%</String></StandardLayoutParams>";
 
-        static string BarGraph(string variable) => PartXml(Child("BarGraphPart", 0, 0, 200, 40,
+        static string BarGraph(string variable, string frame = "") => Child("BarGraphPart", 0, 0, 200, 40,
             "<String name=\"Orientation\">Horizontal</String><String name=\"DrawBarFrom\">Left</String>" +
             "<Double name=\"Min\">0</Double><Double name=\"Max\">200</Double><Float name=\"BarSizePercent\">100</Float>" +
             "<Double name=\"Variable\">" + variable + "</Double>" +
             "<Array name=\"Children\"><Group name=\"Inset\">" + Fills + "<Array name=\"Children\"><Rectangle name=\"Bar\">" + Fills +
-            "<Color name=\"FillColor\">0xFFFF0000</Color></Rectangle></Array></Group></Array>" +
-            "<Ref name=\"BarPath\">#Part:Children[0].Children[0]</Ref>"));
+            "<Color name=\"FillColor\">0xFFFF0000</Color></Rectangle></Array></Group>" + frame + "</Array>" +
+            "<Ref name=\"BarPath\">#Part:Children[0].Children[0]</Ref>");
 
         [Fact]
         public void BarGraphFillsTheShareOfItsVariableWithinMinAndMax()
         {
-            DrawEngine engine = Load(BarGraph("150"));
+            DrawEngine engine = Load(PartXml(BarGraph("150")));
             Bitmap b = Draw(engine);
             Assert.Equal(Red, b.GetPixel(140, 20));
             Assert.Equal(Black, b.GetPixel(160, 20));
@@ -36,23 +36,36 @@ namespace HMI.Tests
             Assert.Equal(Red, Draw(engine).GetPixel(198, 20));
         }
 
-        static string Gauge(string variable) => PartXml(Child("CircularGaugePart", 0, 0, 200, 120,
+        static string Gauge(string variable, int x = 0) => Child("CircularGaugePart", x, 0, 200, 120,
             "<Float name=\"RotationAngle\">0</Float><Float name=\"SweepAngle\">180</Float>" +
             "<Double name=\"Min\">0</Double><Double name=\"Max\">100</Double><Double name=\"Variable\">" + variable + "</Double>" +
             "<Array name=\"Children\"><Group name=\"Scale\"><Float name=\"X\">0</Float></Group><Group name=\"Labels\"><Float name=\"X\">0</Float></Group>" +
             "<Rectangle name=\"Needle\"><Float name=\"X\">40</Float><Float name=\"Y\">58</Float><Float name=\"Width\">120</Float><Float name=\"Height\">4</Float><Float name=\"Rotation\">0</Float>" +
             "<Color name=\"FillColor\">0xFFFF0000</Color></Rectangle></Array><String name=\"NeedleViewPath\">Needle</String>" +
-            "<Ref name=\"ScalePath\">#Part:Children[0]</Ref><Ref name=\"LabelsPath\">#Part:Children[1]</Ref><Ref name=\"NeedlePath\">#Part:Children[2]</Ref>"));
+            "<Ref name=\"ScalePath\">#Part:Children[0]</Ref><Ref name=\"LabelsPath\">#Part:Children[1]</Ref><Ref name=\"NeedlePath\">#Part:Children[2]</Ref>");
 
         [Fact]
         public void GaugeNeedleTurnsWithItsVariable()
         {
-            Bitmap low = Draw(Load(Gauge("0")));
-            Bitmap middle = Draw(Load(Gauge("50")));
+            Bitmap low = Draw(Load(PartXml(Gauge("0"))));
+            Bitmap middle = Draw(Load(PartXml(Gauge("50"))));
             Assert.Equal(Red, low.GetPixel(150, 60));
             Assert.Equal(Black, low.GetPixel(100, 20));
             Assert.Equal(Black, middle.GetPixel(150, 60));
             Assert.Equal(Red, middle.GetPixel(100, 20));
+        }
+
+        [Fact]
+        public void AnUnresolvedVariableReferenceCountsAsNoVariableAndThePartStillDraws()
+        {
+            const string Unresolved = "@Var:Tank.Level";
+            string frame = "<Rectangle name=\"Frame\">" + Fills + "<Color name=\"StrokeColor\">0xFF0000FF</Color><Float name=\"StrokeWidth\">4</Float></Rectangle>";
+            Bitmap b = Draw(Load(PartXml(BarGraph(Unresolved, frame) + Gauge(Unresolved, 200) +
+                Child("Rectangle", 0, 80, 40, 40, "<Color name=\"FillColor\">0xFF0000FF</Color>"), 400)), 1, 400, 120);
+            Assert.Equal(Blue, b.GetPixel(20, 100));
+            Assert.Equal(Blue, b.GetPixel(100, 1));
+            Assert.Equal(Black, b.GetPixel(100, 20));
+            Assert.Equal(Red, b.GetPixel(300, 20));
         }
     }
 }

@@ -30,12 +30,13 @@ namespace FenriRa
             partImagePath = new Dictionary<Int32, string>();
         }
         /// <summary>
-        /// The view cache is not cleared, so views outlive their parts until DeletePartView or
-        /// SetPartImagePath.
+        /// Drops every part with its cached view and image path, so a part created afterwards
+        /// under an ID used before gets a view of its own.
         /// </summary>
         public void Dispose()
         {
             partDictionary.Clear();
+            partViewDictionary.Clear();
             partImagePath.Clear();
             currentPartImagePath = "";
         }

@@ -92,7 +92,8 @@ namespace HMI.Views
 						BarLayoutIsDirty = true;
 						break;
 					case "Variable":
-						variable = (CoreValue)member;
+						// An unresolved @Var: reference holds no number and counts as no Variable.
+						variable = ((CoreValue)member).ValueAsString().Contains("@Var:") ? null : (CoreValue)member;
 						break;
 					case "BarSizePercent":
 						barSizePercent = ((CoreValue)member).ValueAsFloat() / 100.0f;

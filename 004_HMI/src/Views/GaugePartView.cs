@@ -48,7 +48,8 @@ namespace HMI.Views
                         minValue = ((CoreValue)member).ValueAsDouble();
                         break;
                     case "Variable":
-                        variable = (CoreValue)member;
+                        // An unresolved @Var: reference holds no number and counts as no Variable.
+                        variable = ((CoreValue)member).ValueAsString().Contains("@Var:") ? null : (CoreValue)member;
                         break;
                     case "ShowLabels":
                         showLabels = ((CoreValue)member).ValueAsBool();
