@@ -54,7 +54,7 @@ namespace CYTANOR
 			{//if the workspace is empty, extract the file name as workspace name
 				preIndex = curLine.LastIndexOfAny(new char[] { '\\', Path.DirectorySeparatorChar }) + 1;
 				index = curLine.LastIndexOf(".") - preIndex;
-				strName = curLine.Substring(preIndex, index);
+				strName = index < 0 ? curLine.Substring(preIndex) : curLine.Substring(preIndex, index);
 				m_DriverStorage.Name = strName;
 			}
 			bool bRes = true;
@@ -359,8 +359,7 @@ namespace CYTANOR
 							preIndex += " OF ".Length;
 							string baseTagString = curLine.Substring(preIndex, curLine.IndexOf(" ", preIndex) - preIndex);
 							// Only leaf names are imported; for other names the rest of the
-							// statement is not consumed, and its continuation lines are parsed as
-							// lines of their own.
+							// statement is skipped.
 							if (bLeafName)
 							{
 								curLine = InsureLineEndsWith(sr, curLine, ';');
@@ -373,6 +372,8 @@ namespace CYTANOR
 								ArrayList cmtLst = GetCommentListForTagAlias(curLine);
 								aliasList.Add(cmtLst);
 							}
+							else
+								ReadUntillLineEndsWith(sr, curLine, ';');
 						}
 						else
 						{
@@ -387,6 +388,8 @@ namespace CYTANOR
 									tagImportCount ++;
 								}
 							}
+							else
+								ReadUntillLineEndsWith(sr, curLine, ';');
 						}
 					}
 					#endregion
@@ -488,6 +491,8 @@ namespace CYTANOR
 								ArrayList cmtLst = GetCommentListForTagAlias(curLine);
 								aliasList.Add(cmtLst);
 							}
+							else
+								ReadUntillLineEndsWith(sr, curLine, ';');
 						}
 						else
 						{
@@ -502,6 +507,8 @@ namespace CYTANOR
 									tagImportCount ++;
 								}
 							}
+							else
+								ReadUntillLineEndsWith(sr, curLine, ';');
 						}
 					}
 					#endregion
@@ -546,10 +553,7 @@ namespace CYTANOR
 		/// <returns>the complete string</returns>
 		private string InsureLineEndsWith(StreamReader sr, string curLine, char endMark)
 		{
-			// IndexOf finds the first occurrence of the mark, so a line containing the mark
-			// earlier and also at the end still reads more lines; the inner test uses LastIndexOf
-			// instead.
-			if (curLine.IndexOf(endMark) != curLine.Length - 1)
+			if (curLine.LastIndexOf(endMark) != curLine.Length - 1)
 			{
 				// ReadLine returns null at end of stream, so Trim throws there; ImportL5K's catch
 				// turns that into a false result. Concatenation never yields null, so the loop
@@ -572,7 +576,7 @@ namespace CYTANOR
 		/// <param name="endMark"> The special char that the string should end with </param>
 		private void ReadUntillLineEndsWith(StreamReader sr, string curLine, char endMark)
 		{
-			if (curLine.IndexOf(endMark) != curLine.Length - 1)
+			if (curLine.LastIndexOf(endMark) != curLine.Length - 1)
 			{
 				// The lines read here are discarded; the method only advances the reader past the
 				// logical line.

@@ -88,6 +88,19 @@ namespace CYTANOR.Tests
             string text = File.ReadAllText(Plant);
             Assert.False(parser.ImportFile(Write(text.Substring(0, text.IndexOf("Radix := Float);")))));
             Assert.False(parser.ImportFile(Write(text.Substring(0, text.IndexOf("COMMENT.LEVEL")))));
+            Assert.False(new ParserEngine(new DriverStorage()).ImportFile(Path.Combine(Path.GetTempPath(), "Plant")));
+        }
+
+        [Fact]
+        public void AStatementOverSeveralLinesOrWithItsEndMarkInADescriptionIsReadWhole()
+        {
+            string text = File.ReadAllText(Plant).Replace("\t\tT1 : TIMER", "\t\tBad__Counts : DINT[12] := [0,0,0,0,0,0,\n\t\t0,0,0,0,0,0];\n"
+                + "\t\tT2 : DINT (Description := \"a;b\") := 0;\n\t\tT1 : TIMER");
+            DriverStorage storage = Import(Write(text));
+            Assert.Null(storage.GetTag("0000!Bad__Counts"));
+            Assert.Equal(new ArrayList { "!Top", "a;b" }, storage.GetTag("0000!T2").Comment);
+            Assert.Equal("TIMER", TypeOf(storage, 0, "T1"));
+            Assert.Equal("Ramp", TypeOf(storage, 0, "Ramp1"));
         }
 
         [Theory]
