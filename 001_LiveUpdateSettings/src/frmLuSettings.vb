@@ -55,7 +55,7 @@ Public Class frmLuSettings
     Private strApplicationLanguage As String
     ''' <summary>
     ''' Field initializers run before the body of New, so this value is read once when the form is
-    ''' created. getAllXMLConfigFiles lists this folder, not the text in txtConfigDir.
+    ''' created. getAllXMLConfigFiles lists the folder shown in txtConfigDir, not this one.
     ''' </summary>
     Private LU_CONFIG_FILE_DIRECTORY As String = regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\XMLConfigDirectory")
     Private DEVELOPER_MODE As Boolean = False
@@ -101,7 +101,6 @@ catchException:
                                                         System.Reflection.MethodInfo.GetCurrentMethod().Name)
         debug(" ---- ERROR ---- " & Err.Description, strLocationString)
         My.Application.ChangeUICulture(applicationLanguage.en.ToString)
-        InitializeComponent()
     End Sub
 
     ''' <summary>
@@ -507,8 +506,8 @@ catchException:
         Me.lstSwUnderLUControll.Items.Clear()
         For Each strFileName In xmlFiles
             tmpFile = strFileName
-            ' The test runs on the full path, so a folder name containing the prefix also matches.
-            If tmpFile.ToLower.IndexOf(LU_SETTINGS_FILENAME_PREFIX.ToLower) >= 0 Then
+            ' The test runs on the file name, so a folder name containing the prefix does not match.
+            If IO.Path.GetFileName(tmpFile).ToLower.IndexOf(LU_SETTINGS_FILENAME_PREFIX.ToLower) >= 0 Then
                 XMLReader(tmpFile)
             End If
         Next strFileName
@@ -570,7 +569,7 @@ catchException:
         On Error GoTo catchException
         Dim xmlConfigFiles As ArrayList = New Collections.ArrayList
         Dim strFilePath As String
-        For Each strFilePath In IO.Directory.GetFiles(LU_CONFIG_FILE_DIRECTORY, LU_XML_FILE_PATTERN)
+        For Each strFilePath In IO.Directory.GetFiles(txtConfigDir.Text, LU_XML_FILE_PATTERN)
             xmlConfigFiles.Add(strFilePath)
         Next
         Return xmlConfigFiles

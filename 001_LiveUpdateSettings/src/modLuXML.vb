@@ -75,7 +75,7 @@ ErrExit:
         'open xml file
         Dim reader As Xml.XmlReader = New Xml.XmlTextReader(fileName) With {.XmlResolver = Nothing}
         ' From here any error jumps to CloseReader, so a parse error partway through keeps the
-        ' entries already added.
+        ' entries already added, and the error is logged.
         On Error GoTo CloseReader
 
         'process each XML node
@@ -139,6 +139,11 @@ ErrExit:
         End While
 
 CloseReader:
+        If Err.Number <> 0 Then
+            debug(LU_ERROR + Err.Description, modLuLog.getLocationString( _
+                  System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.Name, _
+                  System.Reflection.MethodInfo.GetCurrentMethod.Name))
+        End If
         reader.Close()
         reader = Nothing
 

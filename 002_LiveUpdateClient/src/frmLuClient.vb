@@ -67,8 +67,6 @@ Error_Handler:
 
         My.Application.ChangeUICulture("en")
 
-        Call InitializeComponent()
-
     End Sub
 
     ''' <summary>
@@ -407,11 +405,13 @@ Error_Handler:
         User_firstname = liveUpdateSubKeyKey.GetValue("OwnerFirstName", " ")
         User_lastname = liveUpdateSubKeyKey.GetValue("OwnerLastName", " ")
         LicenseUser = User_firstname + " " + User_lastname
+        liveUpdateSubKeyKey.Close()
         mykey.Close()
         Exit Sub
 
 Error_Handler:
         debug(" ---- ERROR ---- " + Err.Description, strLocation)
+        If mykey IsNot Nothing Then mykey.Close()
     End Sub
     'Add license ,eula and contact file paths (LUCNFR00017101)--End
 
@@ -628,8 +628,8 @@ Error_Handler:
             Dim xmlFileName As String
 
             For Each xmlFileName In codeUpgradeList
-                ' Only XML files whose path contains "luSettings" are read as settings.
-                If xmlFileName.IndexOf(LU_SETTINGS_FILENAME_PREFIX) >= 0 Then
+                ' Only XML files whose name contains "luSettings" are read as settings.
+                If IO.Path.GetFileName(xmlFileName).IndexOf(LU_SETTINGS_FILENAME_PREFIX) >= 0 Then
                     'read settingsxml
 
                     modLuXML.XMLReader(xmlFileName)
@@ -1171,7 +1171,7 @@ Error_Handler:
 
             myASPNETProcess = System.Diagnostics.Process.Start(IO.Path.Combine(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory"), "luSettings", "LiveUpdateSettings.exe"))
 
-        Catch ex As ApplicationException
+        Catch ex As Exception
 
         End Try
 

@@ -43,7 +43,7 @@ Module modLuAnimateForm
         Dim iFlag As Int32 = 0
         ' Always moves the form to the bottom-right corner of the primary screen's working area
         ' first. For example, a 300x100 form on a 1920x1040 area lands at (1620, 940).
-        window.Bounds = New Rectangle(System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Width - window.Width, System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height - window.Height, window.Width, window.Height)
+        window.Bounds = New Rectangle(System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Right - window.Width, System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Bottom - window.Height, window.Width, window.Height)
         ' The flags are distinct bits, so adding them combines them.
         Select Case animationKind
             Case formAnimationKind.FADE_IN

@@ -154,6 +154,15 @@ Public Class ClientTests
     End Sub
 
     <Fact>
+    Public Sub SettingsWithoutTheSettingsProgramLeavesTheClientOpen()
+        Setup()
+        Using client As frmLuClient = OpenClient()
+            client.btnSettings.PerformClick()
+            Assert.True(client.Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LanguageChangedInTheRegistrySwitchesOnTheNextTick()
         Setup()
         Using client As frmLuClient = OpenClient()
