@@ -36,6 +36,32 @@ namespace HMI.Tests
             Assert.Equal(Red, Draw(engine).GetPixel(198, 20));
         }
 
+        [Fact]
+        public void AMarkerSmallerThanItsBarSitsInsideIt()
+        {
+            string marker = "<Rectangle name=\"Marker\"><StandardLayoutParams name=\"LayoutParams\"><String name=\"X\">C</String><String name=\"Y\">T</String>" +
+                "<String name=\"Width\">10</String><String name=\"Height\">20</String></StandardLayoutParams><Float name=\"Height\">20</Float><Color name=\"FillColor\">0xFF0000FF</Color></Rectangle>";
+            DrawEngine engine = Load(PartXml(BarGraph("100", marker).Replace("<Rectangle name=\"Bar\">", "<Rectangle name=\"Bar\"><Float name=\"Height\">40</Float>").Replace("</Array><Ref", "</Array><String name=\"BarPosition\">Top</String>" +
+                "<Ref name=\"MarkerPath\">#Part:Children[1]</Ref><Ref")));
+            Bitmap b = Draw(engine);
+            Assert.Equal("T+5", ((HMI.Core.CoreValue)Part(engine, 1).FindObject("Children[0].Children[1].LayoutParams.Y")).ValueAsString());
+            Assert.Equal(Blue, b.GetPixel(102, 22));
+            Assert.Equal(Black, b.GetPixel(102, 2));
+        }
+
+        [Fact]
+        public void ASliderTrackWithoutHeightClosesItsLayoutTransaction()
+        {
+            DrawEngine engine = Load(PartXml(Child("SliderPart", 0, 0, 200, 40,
+                "<String name=\"Orientation\">Horizontal</String><Double name=\"Min\">0</Double><Double name=\"Max\">100</Double><Double name=\"Variable\">50</Double>" +
+                "<Array name=\"Children\"><Group name=\"Inset\">" + Fills + "<Array name=\"Children\"><Rectangle name=\"Bar\">" + Fills +
+                "</Rectangle><Rectangle name=\"Marker\">" + Fills + "</Rectangle></Array></Group></Array><Group name=\"Track\"><Float name=\"Width\">10</Float></Group>" +
+                "<Ref name=\"InsetPath\">#Part:Children[0]</Ref><Ref name=\"BarPath\">#Part:Children[0].Children[0]</Ref>" +
+                "<Ref name=\"MarkerPath\">#Part:Children[0].Children[1]</Ref><Ref name=\"TrackPath\">#Part:Track</Ref>")));
+            Draw(engine);
+            Assert.False(((HMI.Core.CoreStruct)Part(engine, 1).FindObject("Children[0].Track.LayoutParams")).IsInTransaction);
+        }
+
         static string Gauge(string variable, int x = 0) => Child("CircularGaugePart", x, 0, 200, 120,
             "<Float name=\"RotationAngle\">0</Float><Float name=\"SweepAngle\">180</Float>" +
             "<Double name=\"Min\">0</Double><Double name=\"Max\">100</Double><Double name=\"Variable\">" + variable + "</Double>" +
@@ -53,6 +79,18 @@ namespace HMI.Tests
             Assert.Equal(Black, low.GetPixel(100, 20));
             Assert.Equal(Black, middle.GetPixel(150, 60));
             Assert.Equal(Red, middle.GetPixel(100, 20));
+        }
+
+        [Fact]
+        public void ANeedlePathNamedAfterTheChildrenAreBuiltScalesThatNeedle()
+        {
+            DrawEngine engine = Load(PartXml(Gauge("0").Replace("<Float name=\"Rotation\">0</Float>", "<Float name=\"Rotation\">0</Float><Float name=\"Scale\">0</Float>")
+                .Replace(">Needle</String>", ">None</String><Float name=\"ImageScale\">0.3</Float>")));
+            Assert.Equal(Red, Draw(engine).GetPixel(150, 60));
+            ((HMI.Core.CoreValue)Part(engine, 1).FindObject("Children[0].NeedleViewPath")).SetStringValue("Needle");
+            Bitmap b = Draw(engine);
+            Assert.Equal(Black, b.GetPixel(150, 60));
+            Assert.Equal(Red, b.GetPixel(120, 60));
         }
 
         [Fact]

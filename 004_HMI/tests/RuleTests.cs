@@ -1,4 +1,6 @@
 using System;
+using System.Globalization;
+using System.Threading;
 using HMI.Core;
 using HMI.DataHandling;
 using HMI.Utils;
@@ -18,11 +20,58 @@ namespace HMI.Tests
             CoreValueColor linear = new CoreValueColor("c", "G:0,0|1,0|0xFFFF0000,0xFF0000FF|0,1");
             Assert.Equal(GradientType.Linear, linear.GradientType);
             Assert.Equal(new[] { 1f, 0f }, linear.GradientEnd);
-            Assert.Equal("G:0,0|1,0|0xFFFF0000,0xFF0000FF|0x0,0x1", linear.ValueAsString());
+            Assert.Equal("G:0,0|1,0|0xFFFF0000,0xFF0000FF|0,1", linear.ValueAsString());
+            Assert.Equal(new[] { 0f, 1f }, ((CoreValueColor)linear.Duplicate()).GradientPositions);
             CoreValueColor radial = new CoreValueColor("c", "R:0.5,0.5|0xFFFFFFFF,0xFF000000|0,1");
             Assert.Equal(GradientType.Radial, radial.GradientType);
             Assert.Null(radial.GradientEnd);
             Assert.True(new HMI.Views.Paint(radial).IsGradient);
+            Assert.Equal(unchecked((int)0xFF000000), new CoreValueColor("c", "").SolidColor);
+            Assert.Equal(unchecked((int)0xFF000000), new CoreValueColor("c", "red").SolidColor);
+            CoreValueColor red = new CoreValueColor("c", "0xFFFF0000");
+            red.SetStringValue("G:0,0|1,0");
+            Assert.Equal("0xFFFF0000", red.ValueAsString());
+        }
+
+        [Fact]
+        public void NumbersWrittenAsTextReadBackAlikeUnderACommaDecimalCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                CoreValueDouble d = new CoreValueDouble("d", 0);
+                d.SetStringValue("1.5");
+                Assert.Equal(1.5, d.ValueAsDouble());
+                CoreValueFloat f = new CoreValueFloat("f", 0);
+                f.SetStringValue("2.5");
+                Assert.Equal(2.5f, f.ValueAsFloat());
+                CoreValueString s = new CoreValueString("s", "1");
+                s.SetDoubleValue(1.5);
+                s.AddFloat(1);
+                Assert.Equal("2.5", s.ValueAsString());
+                const string Gradient = "G:0.5,0|1,0.5|0xFFFF0000,0xFF0000FF|0,1";
+                Assert.Equal(Gradient, new CoreValueColor("c", Gradient).ValueAsString());
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
+        public void TextReadsAsBoolByItsWordOrItsNumber()
+        {
+            CoreValueString s = new CoreValueString("s", "");
+            Assert.False(s.ValueAsBool());
+            s.SetStringValue("false");
+            Assert.False(s.ValueAsBool());
+            s.SetBoolValue(true);
+            Assert.True(s.ValueAsBool());
+            s.Toggle();
+            Assert.Equal("0", s.ValueAsString());
+            s.SetStringValue("0.5");
+            Assert.True(s.ValueAsBool());
         }
 
         [Fact]
@@ -30,10 +79,14 @@ namespace HMI.Tests
         {
             FenriRa.DrawEngine engine = Drawing.Load(Drawing.PartXml(
                 Drawing.Child("Rectangle", 0, 0, 10, 10, "<Color name=\"FillColor\">0xFF123456</Color>") +
-                Drawing.Child("Ellipse", 0, 0, 10, 10, "<Color name=\"FillColor\">@Part:Children[0].FillColor</Color>")));
+                Drawing.Child("Ellipse", 0, 0, 10, 10, "<Color name=\"FillColor\">@Part:Children[0].FillColor</Color>")).Replace("</Part>",
+                "<Array name=\"Levels\"><Float>1</Float><Float>2</Float><Float>3</Float></Array><Int name=\"Missing\">@Part:Nothing</Int></Part>"));
             CoreStruct part = Drawing.Part(engine, 1);
             Assert.Equal("0xFF123456", ((CoreValue)part.FindObject("Children[1].FillColor")).ValueAsString());
             Assert.Same(part.FindObject("Children[0].FillColor"), part.FindObject("Children.0.FillColor"));
+            Assert.Equal("3", ((CoreValue)part.FindObject("Levels[2]")).ValueAsString());
+            Assert.Null(part.FindObject("Children[9]"));
+            Assert.Equal(0, ((CoreValue)part.FindObject("Missing")).ValueAsInt());
             Assert.True(engine.PartPropertyChange(1, "Children[0].FillColor", "0xFF654321"));
             Assert.Equal("0xFF654321", ((CoreValue)part.FindObject("Children[1].FillColor")).ValueAsString());
         }

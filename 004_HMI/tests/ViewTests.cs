@@ -1,5 +1,7 @@
 using System.Drawing;
 using FenriRa;
+using HMI.Core;
+using HMI.Views;
 using Xunit;
 using static HMI.Tests.Drawing;
 
@@ -87,6 +89,57 @@ namespace HMI.Tests
             Assert.True(b.GetPixel(97, 25).B > 240 && b.GetPixel(97, 25).R < 15);
             Assert.True(b.GetPixel(150, 50).R > 240);
             Assert.True(b.GetPixel(150, 5).R < 60);
+        }
+
+        [Fact]
+        public void ScaledHiddenAndIncompleteViewsDrawAsTheirMembersSay()
+        {
+            Bitmap b = Draw(Load(PartXml(
+                Child("Rectangle", 20, 20, 20, 20, Fill("0xFFFF0000") + Float("Scale", 2)) +
+                Child("Selector", 60, 0, 20, 20, "<Bool name=\"IsVisible\">0</Bool><Int name=\"SelectedIndex\">0</Int><Array name=\"Selections\">" +
+                    Child("Rectangle", 0, 0, 20, 20, Fill("0xFF00FF00")) + "</Array>") +
+                Child("Line", 0, 0, 0, 0, Stroke("0xFF0000FF", 4) + Points("1,2")) +
+                Child("CircularScale", 0, 60, 60, 60, Float("RotationAngle", 0) + Float("SweepAngle", 360) + Float("InnerRadius", 50) + Float("OuterRadius", 100) +
+                    "<Int name=\"MajorTickDivisions\">4</Int><Int name=\"MinorTickDivisions\">2</Int>" + Float("MinorTickStrokeWidth", 4) +
+                    "<Color name=\"MinorTickStrokeColor\">0xFF00FF00</Color><String name=\"MinorTickAlignment\">Center</String>" + Float("MinorTickStrokeLength", 100)) +
+                Child("Rectangle", 100, 0, 20, 20, Fill("0xFF0000FF")))));
+            Assert.Equal(Red, b.GetPixel(12, 12));
+            Assert.Equal(Black, b.GetPixel(70, 10));
+            Assert.True(Count(b, new Rectangle(0, 60, 60, 60), Green) > 20);
+            Assert.Equal(Blue, b.GetPixel(110, 10));
+        }
+
+        [Fact]
+        public void AShellTooSmallForItsShapeDrawsItAgainOnceLargeEnough()
+        {
+            DrawEngine engine = Load(PartXml(Child("Shell", 0, 0, 10, 10, Fill("0xFF0000FF") + "<String name=\"MeterShape\">Pie</String>" +
+                Float("RotationAngle", 0) + Float("SweepAngle", 180) + Float("BorderWidth", 10))));
+            Draw(engine);
+            ((CoreValue)Part(engine, 1).FindObject("Children[0].Width")).SetFloatValue(100);
+            ((CoreValue)Part(engine, 1).FindObject("Children[0].Height")).SetFloatValue(100);
+            Bitmap b = Draw(engine);
+            Assert.Equal(Blue, b.GetPixel(50, 20));
+            Assert.Equal(Black, b.GetPixel(50, 80));
+        }
+
+        class CountingView : CoreObjectView
+        {
+            public int Updates;
+            public CountingView(CoreStruct model) : base(model) { }
+            public override void PostUpdate() { Updates++; }
+        }
+
+        [Fact]
+        public void ADisposedViewNoLongerFollowsItsModel()
+        {
+            CoreStruct model = new CoreStruct("r", "Rectangle");
+            CountingView view = new CountingView(model);
+            int updates = view.Updates;
+            view.Dispose();
+            model.BeginTransaction();
+            model.EndTransaction();
+            Assert.Equal(updates, view.Updates);
+            new CountingView(null).Dispose();
         }
 
         static int Count(Bitmap b, Rectangle area, Color color)

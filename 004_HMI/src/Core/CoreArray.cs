@@ -38,8 +38,11 @@ namespace HMI.Core {
             }
             set {
                 try {
-                    // An index outside 0..Count-1 makes the assignment throw, and the catch only
-                    // traces it; the list never grows through the indexer.
+                    // An index outside 0..Count-1 makes the assignment throw, and a null value is
+                    // refused before it is stored; the catch traces and rethrows, and the list
+                    // never grows through the indexer.
+                    if (value == null)
+                        throw new ArgumentNullException("value");
                     bool indexExists = (i < Count && i >= 0);
                     if (indexExists) {
                         // The replaced element is detached first, so it no longer names this array
@@ -51,13 +54,10 @@ namespace HMI.Core {
                     } else {
                         elements[i] = value;
                     }
-                    // A null value throws here after it has been stored, so the slot ends up null
-                    // and only a trace is written.
                     value.Parent = this;
                 } catch (Exception) {
-                    // Every failure, whether a bad index or a null value, is swallowed; callers
-                    // get no signal that the set failed.
                     Trace.Debug("Invalid array index " + i);
+                    throw;
                 }
             }
         }
@@ -93,8 +93,9 @@ namespace HMI.Core {
             // try parsing the first component of the path as an int.
             if (int.TryParse(namePathList[0], out requestedIndex)) {
                     // A numeric first segment is always taken as a position, never as a name; an
-                    // out-of-range number throws from the getter instead of returning null.
-                    foundObject = this[requestedIndex];
+                    // out-of-range number finds nothing.
+                    if (requestedIndex >= 0 && requestedIndex < Count)
+                        foundObject = this[requestedIndex];
             }
             else {
                 // try to find 'namePathList[0]' in list elements

@@ -31,16 +31,17 @@ namespace HMI.Core
                 // MoveToContent skips whitespace, comments and processing instructions, so the
                 // loop test only ever sees elements, text or end elements.
                 r.MoveToContent();
-                // The reader must enter positioned just inside the array element; on a malformed
-                // document that never yields an end element, the loop relies on ParseOneMember or
-                // the reader throwing.
-                while ( r.NodeType != XmlNodeType.EndElement ) // Stop when the endElement for the parent node is found
+                // The reader must enter positioned just inside the array element, on its first
+                // child or on the array's own end element; the loop ends at the end element of
+                // the array's depth.
+                int arrayDepth = r.NodeType == XmlNodeType.EndElement ? r.Depth : r.Depth - 1;
+                while ( r.NodeType != XmlNodeType.EndElement || r.Depth != arrayDepth ) // Stop when the endElement for the parent node is found
                 {
                     if (r.NodeType == XmlNodeType.Element)
                     {
                         // ParseOneMember consumes the member's content and children, so after it
-                        // returns the reader sits on that member's end element, or on the next
-                        // node for a self-closing member.
+                        // returns the reader sits on that member's end element, on a scalar
+                        // member's text, or on the next node for a self-closing member.
                         CoreObject newObject = ParseOneMember(r);
                         if (newObject != null)
                             parentArray.AppendElement(newObject);
@@ -147,9 +148,9 @@ namespace HMI.Core
         //
         public static bool IsReferenceNotificationRequested(string name)
         {
-            // Tests the raw string, so a composite reference beginning with '(' never requests
-            // notification even if it contains '@'.
-            return name.StartsWith("@");
+            // Opening parentheses of a composite reference are skipped, so "(@Part:a).b" requests
+            // notification.
+            return SkipOpenParens(name).StartsWith("@");
         }
 
         public static IValue FindReferencedCoreValue(string reference, out CoreValueRefType refType, CoreStruct part = null)

@@ -23,8 +23,8 @@ namespace HMI.Core {
             }
         }
         public CoreValueColor(string name, string initialValue, CoreObject parent = null) : base(name, "Color", parent) {
-            // Text not starting with 0x or # is read as a gradient; when parsing returns false the
-            // colour falls back to opaque black.
+            // Text starting with G:, R: or A: is read as a gradient; when parsing returns false,
+            // for other text or too few gradient parts, the colour falls back to opaque black.
             if (!ParseColor(initialValue)) {
                 SolidColor = unchecked((int)0xff000000);
             }
@@ -48,14 +48,14 @@ namespace HMI.Core {
                 start = "G";
                 // Only linear gradients write an end point, matching the extra token the parser
                 // reads for them.
-                end = GradientStart[0] + "," + GradientStart[1] + "|" +
-                          GradientEnd[0] + "," + GradientEnd[1] + "|";
+                end = Invariant(GradientStart[0]) + "," + Invariant(GradientStart[1]) + "|" +
+                          Invariant(GradientEnd[0]) + "," + Invariant(GradientEnd[1]) + "|";
             } else if (GradientType == HMI.Utils.GradientType.Radial) {
                 start = "R";
-                end = GradientStart[0] + "," + GradientStart[1] + "|";
+                end = Invariant(GradientStart[0]) + "," + Invariant(GradientStart[1]) + "|";
             } else if (GradientType == HMI.Utils.GradientType.Angular) {
                 start = "A";
-                end = GradientStart[0] + "," + GradientStart[1] + "|";
+                end = Invariant(GradientStart[0]) + "," + Invariant(GradientStart[1]) + "|";
             } else {
                 return "<Invalid Color>";
             }
@@ -70,19 +70,19 @@ namespace HMI.Core {
             for (i = 0; i < GradientPositions.Length; i++) {
                 if (i > 0)
                     startends += ",";
-                // Positions are written with a 0x prefix though they are floats.
-                startends += "0x" + GradientPositions[i];
+                // Positions are written as plain floats, the form the parser reads back.
+                startends += Invariant(GradientPositions[i]);
             }
             return startends;
         }
+        private static string Invariant(float f) { return f.ToString(System.Globalization.CultureInfo.InvariantCulture); }
         public override int ValueAsInt() { return SolidColor; }
         public override long ValueAsLong() { return SolidColor; }
         public override float ValueAsFloat() { return SolidColor; }
         public override double ValueAsDouble() { return SolidColor; }
-        public override bool ValueAsBool() { return SolidColor != 0; }
+        public override bool ValueAsBool() { return SolidColor != 0 && SolidColor != unchecked((int)0xff000000); }
         /// <summary>
-        /// Malformed text, such as too few gradient tokens, throws inside ParseColor; the exception
-        /// is discarded here, leaving the value as it was before the failing step.
+        /// Malformed text, such as too few gradient tokens, leaves the value as it was.
         /// </summary>
         public override void SetStringValue(string newValue) {
             try {
@@ -111,10 +111,10 @@ namespace HMI.Core {
         public override void SetTrue() { SolidColor = unchecked((int)0xffffffff); }
         public override void SetFalse() { SolidColor = unchecked((int)0xff000000); }
         /// <summary>
-        /// Only exactly 0 toggles to white; every other colour, white included, becomes opaque
-        /// black.
+        /// A false colour (0 or opaque black, what SetFalse stores) toggles to white; every other
+        /// colour, white included, becomes opaque black.
         /// </summary>
-        public override void Toggle() { SolidColor = (SolidColor == 0) ? unchecked((int)0xffffffff) : unchecked((int)0xff000000); }
+        public override void Toggle() { SolidColor = !ValueAsBool() ? unchecked((int)0xffffffff) : unchecked((int)0xff000000); }
         public override string DebugString() { return $"{Type} {Name} = {ValueAsString()}\n"; }
         protected bool ParseColor(string colorStr) {
             if (colorStr.StartsWith("0x")) {
@@ -127,25 +127,34 @@ namespace HMI.Core {
                 SolidColor = System.Convert.ToInt32(tmp, 16);
                 return true;
             } else {
+                HMI.Utils.GradientType gradientType;
                 if (colorStr.StartsWith("G:"))
-                    GradientType = HMI.Utils.GradientType.Linear;
+                    gradientType = HMI.Utils.GradientType.Linear;
                 else if (colorStr.StartsWith("R:"))
-                    GradientType = HMI.Utils.GradientType.Radial;
+                    gradientType = HMI.Utils.GradientType.Radial;
                 else if (colorStr.StartsWith("A:"))
-                    GradientType = HMI.Utils.GradientType.Angular;
+                    gradientType = HMI.Utils.GradientType.Angular;
+                else
+                    return false;
 
                 // Strips the two-character type prefix; tokens follow as start|end (linear
-                // only)|colours|positions.
+                // only)|colours|positions. Too few tokens leave the value as it was.
                 string gradientStr = colorStr.Substring(2);
                 string[] tokens = gradientStr.Split('|');
+                if (tokens.Length < (gradientType == HMI.Utils.GradientType.Linear ? 4 : 3))
+                    return false;
                 int i = 0;
-                GradientStart = Utils.Util.ParseFloatArray(tokens[i++]);
-                if (GradientType == HMI.Utils.GradientType.Linear) {
-                    GradientEnd = Utils.Util.ParseFloatArray(tokens[i++]);
-                } else {
-                    GradientEnd = null;
+                float[] start = Utils.Util.ParseFloatArray(tokens[i++]);
+                float[] end = null;
+                if (gradientType == HMI.Utils.GradientType.Linear) {
+                    end = Utils.Util.ParseFloatArray(tokens[i++]);
                 }
-                GradientColors = Utils.Util.ParseHexIntArray(tokens[i++]);
+                // Invalid hex throws here, before anything is changed.
+                int[] colors = Utils.Util.ParseHexIntArray(tokens[i++]);
+                GradientType = gradientType;
+                GradientStart = start;
+                GradientEnd = end;
+                GradientColors = colors;
                 GradientPositions = Utils.Util.ParseFloatArray(tokens[i++]);
                 // Sets the field directly so the gradient type just parsed is not reset by the
                 // SolidColor setter.

@@ -57,9 +57,8 @@ namespace HMI.Core {
 		public override void SetStringValue(string newValue) {
 			// Text that does not parse leaves the value unchanged and raises no notification.
 			try {
-				// double.Parse reads the current culture, so invariant text from ValueAsString may
-				// not parse back on machines with a comma decimal separator.
-				Value = double.Parse(newValue);
+				// Parsed with invariant culture, the form ValueAsString writes.
+				Value = double.Parse(newValue, System.Globalization.NumberFormatInfo.InvariantInfo);
 			} catch(System.Exception) {}
 		}
 		public override void SetIntValue(int newValue) {

@@ -72,9 +72,9 @@ namespace HMI.Core
         {
             try
             {
-                // Single.Parse uses the current culture, so "1.5" may not parse under a
-                // comma-decimal locale. When parsing fails the value is left unchanged.
-                Value = Single.Parse(newValue);
+                // Parsed with invariant culture, the form ValueAsString writes. When parsing
+                // fails the value is left unchanged.
+                Value = Single.Parse(newValue, System.Globalization.NumberFormatInfo.InvariantInfo);
             }
             catch (Exception) { }
             return;

@@ -130,26 +130,36 @@ namespace HMI.Core
 
         public override int ValueAsInt()
         {
+            if (ReferencedObject == null)
+                return 0;
             return ReferencedObject.ValueAsInt();
         }
 
         public override long ValueAsLong()
         {
+            if (ReferencedObject == null)
+                return 0;
             return ReferencedObject.ValueAsLong();
         }
 
         public override float ValueAsFloat()
         {
+            if (ReferencedObject == null)
+                return 0;
             return ReferencedObject.ValueAsFloat();
         }
 
         public override double ValueAsDouble()
         {
+            if (ReferencedObject == null)
+                return 0;
             return ReferencedObject.ValueAsDouble();
         }
 
         public override bool ValueAsBool()
         {
+            if (ReferencedObject == null)
+                return false;
             return ReferencedObject.ValueAsBool();
         }
 
@@ -308,7 +318,7 @@ namespace HMI.Core
         public override string DebugString()
         {
             return string.Format("{0}\n",
-                ReferencedObject.ValueAsString(false));
+                ValueAsString(false));
         }
         #endregion 
     }// class CoreValueRef

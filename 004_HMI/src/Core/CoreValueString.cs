@@ -60,14 +60,13 @@ namespace HMI.Core
 
         public override bool ValueAsBool()
         {
-			// ValueAsInt runs first, so "false", empty text or any non-number throws before the
-			// text checks run. "0.5" truncates to 0 and gives false.
-			if ((this.ValueAsInt() == 0) || (this.ValueAsFloat() == 0F) ||
-				(this.Value.ToLower() == "false") || (this.Value.Length == 0))
+			// The words run first: empty text and "false" give false, "true" (what SetBoolValue
+			// stores) gives true; other text is read as a number, so "0.5" gives true.
+			if ((this.Value.Length == 0) || (this.Value.ToLower() == "false"))
 			{
 				return false;
 			}
-			return true;
+			return (this.Value.ToLower() == "true") || (this.ValueAsDouble() != 0);
         }
 
 		public override void SetStringValue(string newValue)
@@ -77,25 +76,23 @@ namespace HMI.Core
 
 		public override void SetIntValue(int newValue)
 		{
-			// The setters format with the current culture, while the reads parse with invariant
-			// culture. With a comma as the decimal separator, a float written here may not read
-			// back the same.
-			this.Value = newValue.ToString();
+			// Numbers are written with invariant culture, the form the reads parse.
+			this.Value = newValue.ToString(CultureInfo.InvariantCulture);
 		}
 
 		public override void SetLongValue(long newValue)
 		{
-			this.Value = newValue.ToString();
+			this.Value = newValue.ToString(CultureInfo.InvariantCulture);
 		}
 
 		public override void SetFloatValue(float newValue)
 		{
-			this.Value = newValue.ToString();
+			this.Value = newValue.ToString(CultureInfo.InvariantCulture);
 		}
 
 		public override void SetDoubleValue(double newValue)
 		{
-			this.Value = newValue.ToString();
+			this.Value = newValue.ToString(CultureInfo.InvariantCulture);
 		}
 
 		public override void SetBoolValue(bool newValue)

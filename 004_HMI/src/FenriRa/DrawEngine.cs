@@ -140,9 +140,10 @@ namespace FenriRa
                                 CoreObjectFactory.ParseObjectMembers(r, coreStruct);
                                 // Add throws on a duplicate ID; that is caught below and returns
                                 // false, and RemoveAllParts is then skipped so the pushed part
-                                // stays until the next load clears it.
+                                // stays until the next load clears it. An image path set for the
+                                // ID beforehand is replaced.
                                 partDictionary.Add(partID, coreStruct);
-                                partImagePath.Add(partID, imagePath);
+                                partImagePath[partID] = imagePath;
                                 CoreObjectFactory.RemoveAllParts();
                                 Trace.Debug("Parsing Part done");
                                 result = true;
@@ -226,7 +227,7 @@ namespace FenriRa
         {
             partImagePath[partID] = imagePath;
             // The view is dropped so the next draw picks up the new image path.
-            partViewDictionary.Remove(partID);
+            DeletePartView(partID);
         }
 
      }

@@ -212,7 +212,8 @@ namespace HMI.Views
 			}
 
 		/// <summary>
-		/// The value's place within Min and Max, clamped to them, as 0 to 100.
+		/// The value's place within Min and Max, clamped to them, as 0 to 100; 0 when Max equals
+		/// Min.
 		/// </summary>
 		protected double CalculatePercentFromValue (double v)
 			{
@@ -221,7 +222,7 @@ namespace HMI.Views
 			if (v > maxValue)
 				v = maxValue;
 
-			double percent = (v - minValue) / (maxValue - minValue) * 100;
+			double percent = maxValue == minValue ? 0 : (v - minValue) / (maxValue - minValue) * 100;
 
 			return percent;
 			}
@@ -413,18 +414,19 @@ namespace HMI.Views
 						markerHeight = mv.ValueAsDouble();
 					if (bv != null)
 						barHeight = bv.ValueAsDouble();
-					// The marker is pushed outward by a quarter of its excess size over the bar. A
-					// missing Height counts as 0. Marker 40 and bar 20 give 5, so "T-5" or "B+5";
-					// Middle stays "M".
+					// The marker is pushed outward by a quarter of its excess size over the bar, or
+					// inward when it is smaller. A missing Height counts as 0. Marker 40 and bar 20
+					// give 5, so "T-5" or "B+5"; marker 20 and bar 40 give "T+5" or "B-5"; Middle
+					// stays "M".
 					double heightDiff = (markerHeight - barHeight) / 4;
 					string alignment = VertAlignToLayoutChar(barVertAlignment);
 					switch (barVertAlignment)
 						{
 						case VertAlign.Top:
-							alignment += "-" + heightDiff;
+							alignment += (heightDiff > 0 ? "-" : "+") + Math.Abs(heightDiff);
 							break;
 						case VertAlign.Bottom:
-							alignment += "+" + heightDiff;
+							alignment += (heightDiff < 0 ? "-" : "+") + Math.Abs(heightDiff);
 							break;
 						}
 					markerLayout.SetMemberStringValue("Y", alignment);
@@ -481,10 +483,10 @@ namespace HMI.Views
 					switch (barHorizAlignment)
 						{
 						case HorizAlign.Left:
-							alignment += "-" + widthDiff;
+							alignment += (widthDiff > 0 ? "-" : "+") + Math.Abs(widthDiff);
 							break;
 						case HorizAlign.Right:
-							alignment += "+" + widthDiff;
+							alignment += (widthDiff < 0 ? "-" : "+") + Math.Abs(widthDiff);
 							break;
 						}
 					markerLayout.SetMemberStringValue("X", alignment);

@@ -63,6 +63,8 @@ namespace HMI.Views
 					if (values.Length != 8)
 						return null;
 
+					if (path != null)
+						path.Dispose();
 					path = new System.Drawing.Drawing2D.GraphicsPath();
 					path.AddBezier(new System.Drawing.PointF(values[0], values[1]), new System.Drawing.PointF(values[2], values[3]), new System.Drawing.PointF(values[4], values[5]), new System.Drawing.PointF(values[6], values[7]));
 
@@ -80,6 +82,7 @@ namespace HMI.Views
 						coreStruct.SetMemberFloatValue("Width", rect.Width);
 						coreStruct.SetMemberFloatValue("Height", rect.Height);
 
+						path.Dispose();
 						path = new System.Drawing.Drawing2D.GraphicsPath();
 						path.AddBezier(new System.Drawing.PointF(values[0] - this.x, values[1] - this.y), new System.Drawing.PointF(values[2] - this.x, values[3] - this.y), new System.Drawing.PointF(values[4] - this.x, values[5] - this.y), new System.Drawing.PointF(values[6] - this.x, values[7] - this.y));
 					}

@@ -173,6 +173,7 @@ namespace HMI.Views
 					break;
 				case "NeedleViewPath":
 					coreNeedlePath = (member as CoreValue).ValueAsString(false);
+					UpdateNeedleView();
 					break;
 				case "ImageScale":
 					imageScale = (member as CoreValue).ValueAsFloat();

@@ -19,8 +19,8 @@ namespace HMI.Views
 		public float endAngle = 360;
 		public float rotationAngle = 90.0f;
 		public float sweepAngle = 270;
-		public float startAngleRadians = 90;
-		public float endAngleRadians = 360;
+		public float startAngleRadians = Util.DegreesToRadians(90.0f);
+		public float endAngleRadians = Util.DegreesToRadians(360);
 		
 		
 		public float majorTickThickness = 1.0f;
@@ -150,8 +150,11 @@ namespace HMI.Views
 		{
 			if(!isVisible) return;
 			
-			DrawMajorTicks(context);
-			DrawMinorTicks(context);
+			// Ticks without a colour are not drawn.
+			if(majorTickPaint != null && majorTickPaint.paintColor != null)
+				DrawMajorTicks(context);
+			if(minorTickPaint != null && minorTickPaint.paintColor != null)
+				DrawMinorTicks(context);
 		}
 		
 		protected void DrawMajorTicks(Graphics context)
@@ -173,8 +176,7 @@ namespace HMI.Views
 			
 			
 			Brush brush = null;
-			// Draw reads the paint directly, so a stroke width or colour must have arrived before
-			// the first draw.
+			// Draw calls this only once a colour has arrived.
 			ApplyColorToPaint(majorTickPaint.paintColor, out brush);
 			Pen majorTickPen = new Pen(brush, majorTickThickness);
 			
@@ -197,6 +199,8 @@ namespace HMI.Views
 				context.DrawLine(majorTickPen, innerX, innerY, outerX, outerY);
 				
 			}
+			majorTickPen.Dispose();
+			brush.Dispose();
 			
 			context.Restore(savedStates.Pop());
 		}
@@ -251,11 +255,12 @@ namespace HMI.Views
 						outerY = ((innerRadiusPercent + lineLength )/ 100.0f) * outerRing * sin;
 						break;
 					case CircularVertAlign.Center:
+						// The tick is centred in the band between the two radii.
 						lineLength = lineLength / 2;
-						innerX = ((outerRadiusPercent - halfLineLength)/ 100.0f) * outerRing * cos;
-						innerY = ((outerRadiusPercent - halfLineLength)/ 100.0f) * outerRing * sin;
-						outerX = ((innerRadiusPercent + halfLineLength)/ 100.0f) * outerRing * cos;
-						outerY = ((innerRadiusPercent + halfLineLength)/ 100.0f) * outerRing * sin;
+						innerX = ((innerRadiusPercent + outerRadiusPercent) / 2.0f - halfLineLength) / 100.0f * outerRing * cos;
+						innerY = ((innerRadiusPercent + outerRadiusPercent) / 2.0f - halfLineLength) / 100.0f * outerRing * sin;
+						outerX = ((innerRadiusPercent + outerRadiusPercent) / 2.0f + halfLineLength) / 100.0f * outerRing * cos;
+						outerY = ((innerRadiusPercent + outerRadiusPercent) / 2.0f + halfLineLength) / 100.0f * outerRing * sin;
 						break;
 					case CircularVertAlign.Outer:
 						// The tick is anchored at the outer radius and extends inward.
@@ -273,6 +278,8 @@ namespace HMI.Views
 					context.DrawLine(minorTickPen, innerX, innerY, outerX, outerY);
 				}
 			}
+			minorTickPen.Dispose();
+			brush.Dispose();
 			
 			
 			context.Restore(savedStates.Pop());

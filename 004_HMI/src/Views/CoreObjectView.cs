@@ -52,8 +52,8 @@ namespace HMI.Views {
                 this.coreStruct.MemberChanged += new CoreStruct.MemberChangedEventHandler (OnMemberChanged);
                 // Transactions opened on the data model nest with the view's own, so the display
                 // is updated once, when the outermost one ends.
-                this.coreStruct.OnBeginTransaction += (object sender, EventArgs e) => { BeginTransaction (); };
-                this.coreStruct.OnEndTransaction += (object sender, EventArgs e) => { EndTransaction (); };
+                this.coreStruct.OnBeginTransaction += OnModelBeginTransaction;
+                this.coreStruct.OnEndTransaction += OnModelEndTransaction;
             }
 
             this.parentView = theParentView;
@@ -87,17 +87,24 @@ namespace HMI.Views {
         /// and be ready to clean up.
         /// </summary>
         public virtual void UnsubscribeFromNotifications() {
-            // Unsubscribing means the same as disposing; only MemberChanged is removed, and the
-            // transaction handlers stay attached.
+            // Unsubscribing means the same as disposing: MemberChanged and the transaction
+            // handlers are removed.
             Dispose ();
         }
+
+        private void OnModelBeginTransaction(object sender, EventArgs e) { BeginTransaction (); }
+
+        private void OnModelEndTransaction(object sender, EventArgs e) { EndTransaction (); }
 
         // We want to be able to call the code under .Net before garbage collection should be called.
         // We want to avoid making Java call dispose.
         public virtual void Dispose(){
-            // This throws when the view was built with a null core struct, because the constructor
-            // allows null and subscribes nothing in that case.
-            coreStruct.MemberChanged -= OnMemberChanged;
+            // A view built with a null core struct subscribed nothing.
+            if (coreStruct != null) {
+                coreStruct.MemberChanged -= OnMemberChanged;
+                coreStruct.OnBeginTransaction -= OnModelBeginTransaction;
+                coreStruct.OnEndTransaction -= OnModelEndTransaction;
+            }
         }
 
         /// <summary>

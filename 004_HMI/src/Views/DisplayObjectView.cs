@@ -492,7 +492,7 @@ namespace HMI.Views {
             // Scale to the new scale factor
             if (this.scale != 0) {
                 context.TranslateTransform(this.width / 2, this.height / 2);
-                context.ScaleTransform(this.scale / 100, this.scale / 100);
+                context.ScaleTransform(this.scale, this.scale);
                 context.TranslateTransform(-this.width / 2, -this.height / 2);
             }
 

@@ -104,8 +104,9 @@ namespace HMI.Views
             }
 
             // Calculate percent
+            // An empty range (Max equal to Min) gives 0.
             double valueRange = (maxValue - minValue);
-            double percent = (v - minValue) / valueRange;
+            double percent = valueRange == 0 ? 0 : (v - minValue) / valueRange;
 
             // Multiply by 100
             percent = percent * 100;

@@ -116,9 +116,14 @@ namespace HMI.Views
                 {
                     try
                     {
+                        // The bitmap is copied out of the file's image, so it does not need the
+                        // stream kept open, and the previous bitmap is released.
                         using (System.IO.FileStream fileStream = System.IO.File.OpenRead(this.imagePath))
+                        using (System.Drawing.Image loaded = System.Drawing.Image.FromStream(fileStream))
                         {
-                            image = (Bitmap) System.Drawing.Image.FromStream(fileStream);
+                            if (image != null)
+                                image.Dispose();
+                            image = new Bitmap(loaded);
                         }
                     } 
                     catch (Exception)
@@ -153,10 +158,12 @@ namespace HMI.Views
         {
             if (this.isVisible && image != null)
             {
-                // The whole bitmap is stretched into drawRect.
+                // The whole bitmap is stretched into drawRect, or drawn at its own size from the
+                // corner of drawRect when ScaleToFit is off.
                 RectangleF sourceRect = new RectangleF(0, 0, (float)image.Size.Width, (float)image.Size.Height);
+                RectangleF destRect = scaleToFit ? drawRect : new RectangleF(drawRect.Location, sourceRect.Size);
 
-                g.DrawImage(image, drawRect, sourceRect, GraphicsUnit.Pixel);
+                g.DrawImage(image, destRect, sourceRect, GraphicsUnit.Pixel);
 
                 if ( this.strokePaint != null )
                 {

@@ -32,9 +32,12 @@ namespace HMI.Views
                     case "Points":
                         {
                             // Only the first four values are used, as x1, y1, x2, y2. A failed
-                            // cast or fewer than four values throws and is caught below.
+                            // cast throws and is caught below; fewer than four values are ignored.
                             CoreArray coreArray = (CoreArray)member;
-                            coords = coreArray.GetValuesAsFloatArray();
+                            float[] values = coreArray.GetValuesAsFloatArray();
+                            if (values.Length < 4)
+                                break;
+                            coords = values;
                             coreStruct.BeginTransaction();
                             // X, Y, Width and Height become the bounding box of the two end
                             // points: (10,40) and (30,5) give X 10, Y 5, Width 20, Height 35.
@@ -62,7 +65,7 @@ namespace HMI.Views
             if (!isVisible)
                 return;
 
-            if(strokePaint != null)
+            if(strokePaint != null && coords != null)
                 g.DrawLine(strokePaint, coords[0] - x, coords[1] - y, coords[2] - x, coords[3] - y);
         }
 

@@ -142,6 +142,7 @@ namespace HMI.Views
                 float labelX = pos + alignmentOffset;
                 float labelY = horizPos;
                 DrawLabelPath(context, labelStr, labelPath, labelX, labelY);
+                labelPath.Dispose();
             }
         }
 
@@ -209,6 +210,7 @@ namespace HMI.Views
                 float labelX = horizPos;
                 float labelY = pos + vertPos;
                 DrawLabelPath(context, labelStr, labelPath, labelX, labelY);
+                labelPath.Dispose();
             }
         }
 

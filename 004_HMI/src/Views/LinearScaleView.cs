@@ -171,6 +171,7 @@ namespace HMI.Views
                 GraphicsPath gp = new GraphicsPath();
                 gp.AddRectangle(rf);
                 FillPathWithPaint(context, gp, majorTickPaint);
+                gp.Dispose();
             }
         }
 
@@ -185,6 +186,7 @@ namespace HMI.Views
                 GraphicsPath gp = new GraphicsPath();
                 gp.AddRectangle(rf);
                 FillPathWithPaint(context, gp, majorTickPaint);
+                gp.Dispose();
             }
         }
 
@@ -228,6 +230,7 @@ namespace HMI.Views
                     GraphicsPath gp = new GraphicsPath();
                     gp.AddRectangle(rf);
                     FillPathWithPaint(context, gp, minorTickPaint); 
+                    gp.Dispose();
                 }
             }
         }
@@ -268,6 +271,7 @@ namespace HMI.Views
                     GraphicsPath gp = new GraphicsPath();
                     gp.AddRectangle(rf);
                     FillPathWithPaint(context, gp, minorTickPaint); 
+                    gp.Dispose();
                 }
             }
         }

@@ -38,6 +38,8 @@ namespace HMI.Views
                 switch (member.Name)
                 {
                     case "Points":
+                        if (path != null)
+                            path.Dispose();
                         path = PathFromPoints(member);
                         break;
                     default:
@@ -98,6 +100,7 @@ namespace HMI.Views
 
 
                             // *** Update the path itself relative to the new coords of the bounds
+                            gp.Dispose();
                             gp = new GraphicsPath();
                             List<PointF> newPoints = new List<PointF>();
                             for (int i = 0; i < floatArray.Length; i += 2)

@@ -89,8 +89,8 @@ namespace HMI.Views
 		public void FillRoundRectangle(Graphics g, Brush brush, float x, float y, float width, float height, float radius)
 		{
 			RectangleF baseRect = new RectangleF(x, y, width, height);
-			GraphicsPath gp = GetRoundedRect(baseRect, radius);
-			g.FillPath(brush, gp);
+			using (GraphicsPath gp = GetRoundedRect(baseRect, radius))
+				g.FillPath(brush, gp);
 		}
 		
 
@@ -119,8 +119,8 @@ namespace HMI.Views
 		public void DrawRoundRectangle(Graphics g, Pen pen, float x, float y, float width, float height, float radius)
 		{
 			RectangleF baseRect = new RectangleF(x, y, width, height);
-			GraphicsPath gp = GetRoundedRect(baseRect, radius);
-			g.DrawPath(pen, gp);
+			using (GraphicsPath gp = GetRoundedRect(baseRect, radius))
+				g.DrawPath(pen, gp);
 		}
 
 

@@ -131,6 +131,8 @@ namespace HMI.Views
         public override void Draw(Graphics context)
         {
             Trace.Debug("Begin Draw");
+            if (!isVisible)
+                return;
 
             // Draw the visible child view
             if (selectedIndex >= 0 && selectedIndex < selectionViews.Count && selectionViews[selectedIndex] != null)

@@ -89,9 +89,10 @@ namespace HMI.Views
 
                 float HSweep = (360 - sweepAngle) % 360;
                 float x1 = (float)(borderWidth / Math.Sin((double)(Util.DegreesToRadians(HSweep / 2))));
+                // A shape that cannot be built at this size is drawn as a full circle for this draw
+                // only, so the arc comes back once the shell is large enough.
                 if (borderWidth > WX || ((x1 > WX) && sweepAngle > 180) || (IR + borderWidth > WX))
                 {
-                    isFullCircle = true;
                     if (fillPaint != null)
                         g.FillEllipse(fillPaint, new RectangleF(0, 0, width, height));
                     if (strokePaint != null)
@@ -128,13 +129,14 @@ namespace HMI.Views
                     float rrr = borderWidth / WX;
                     if (Math.Abs(rrr) > 1)
                     {
-                        isFullCircle = true;
                         if (fillPaint != null)
-                            g.DrawEllipse(new Pen(fillPaint), rect);
+                            using (Pen pen = new Pen(fillPaint))
+                                g.DrawEllipse(pen, rect);
                         if (strokePaint != null)
                             g.DrawEllipse(strokePaint, rect);
                     }
                 }
+                gp.Dispose();
 
             }
         }

@@ -116,9 +116,16 @@ namespace HMI.Views
 
                             if (fileName != null)
                             {
-                                FileStream fileStream = File.OpenRead(fileName);
-                                bitmap = (Bitmap)Image.FromStream(fileStream);
-                                fileStream.Close();
+                                // Copied out of the file's image, so the bitmap does not need the
+                                // stream kept open; the stream is closed and the previous bitmap
+                                // released.
+                                using (FileStream fileStream = File.OpenRead(fileName))
+                                using (Image loaded = Image.FromStream(fileStream))
+                                {
+                                    if (bitmap != null)
+                                        bitmap.Dispose();
+                                    bitmap = new Bitmap(loaded);
+                                }
                             }
 
                             isSliceLayoutDirty = true;

@@ -111,7 +111,7 @@ namespace HMI.Views
 
 			if (thumbView != null)
 				{
-				thumbView.coreStruct.AddMember(new CoreValueFloat("Scale", 100.0f, null));
+				thumbView.coreStruct.AddMember(new CoreValueFloat("Scale", 1.0f, null));
 
 				// Get smallest bar dimension
 				float smallestBarDimension;
@@ -123,8 +123,9 @@ namespace HMI.Views
 				// Get thumb image dimension (in direction of orientation)
 				float thumbDimension =  (orientation == Orientation.Horizontal) ? thumbView.height : thumbView.width;
 
-				// Scale 50, smallest bar side 40 and thumb size 80 give 25.
-				float newScale = (thumbScale * smallestBarDimension) / thumbDimension;
+				// ThumbImageScale is a percent of the bar: 50, smallest bar side 40 and thumb size
+				// 80 give a scale of 0.25.
+				float newScale = (thumbScale * smallestBarDimension) / thumbDimension / 100;
 
 				thumbView.coreStruct.BeginTransaction();
 				thumbView.coreStruct.SetMemberFloatValue("Scale", newScale);
@@ -213,7 +214,7 @@ namespace HMI.Views
 					CoreValue ih = coreInset.GetMemberValue("Height");
 
 					if (mh == null || th == null || my == null || ih == null)
-						return;
+						break;
 
 					// Halves centre the track on the marker. With marker height 30 at Y 5 and
 					// track 10, Top gives "T+15". With inset 100, Bottom gives 100-5-30=65, then
@@ -246,7 +247,7 @@ namespace HMI.Views
 					CoreValue iw = coreInset.GetMemberValue("Width");
 
 					if (cw == null || tw == null || cx == null || iw == null)
-						return;
+						break;
 
 					// The vertical case reuses the height variables for widths.
 					trackHeight = tw.ValueAsDouble() / 2.0;
@@ -275,21 +276,15 @@ namespace HMI.Views
 			}
 
 		/// <summary>
-		/// Percent here is a fraction 0..1, clamped to the range and then snapped. Min 0 and max
+		/// Percent here is a fraction 0..1, snapped and then clamped to the range. Min 0 and max
 		/// 100 at 0.37 give 37; snap 5 rounds 7.4 to 7, giving 35. A snap interval of zero or less
-		/// disables snapping.
+		/// disables snapping. Max 98 with snap 5 at the end gives 98, not 100.
 		/// </summary>
 		protected double CalculateValueFromPercent (double percent)
 			{
 			double n;
 			double delta = (maxValue - minValue);
 			n = minValue + (delta * percent);
-
-			// Limit to range
-			if (n < minValue)
-				n = minValue;
-			else if (n > maxValue)
-				n = maxValue;
 
 			// Adjust for snap
 			if (snapInterval > 0.0)
@@ -298,6 +293,12 @@ namespace HMI.Views
 				double snappedVal = Math.Round(n / snapInterval);
 				n = snappedVal * snapInterval;
 				}
+
+			// Limit to range
+			if (n < minValue)
+				n = minValue;
+			else if (n > maxValue)
+				n = maxValue;
 
 			return n;
 			}

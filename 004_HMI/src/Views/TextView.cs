@@ -189,7 +189,12 @@ namespace HMI.Views
         protected void CreateFont()
         {
             if (fontName != null && fontSize > 0)
+            {
+                // The font replaced is released.
+                if (font != null)
+                    font.Dispose();
                 font = Util.CreateFont(fontName, fontSize, fontStyle);
+            }
         }
 
         /// <summary>
