@@ -214,6 +214,7 @@ namespace HMI.Views
 			// give (90 - 60) * 0.5 = 15, so an inner-aligned tick spans 60% to 75% of width / 2.
 			float lineLength = ((outerRadiusPercent - innerRadiusPercent) * (minorTickLengthPercent/100.0f));
 			float halfLineLength = lineLength / 2.0f;
+			float bandMiddle = (innerRadiusPercent + outerRadiusPercent) / 2.0f;
 			float outerRing = width / 2.0f;
 			
 			float originX = width * 0.5f;
@@ -257,10 +258,10 @@ namespace HMI.Views
 					case CircularVertAlign.Center:
 						// The tick is centred in the band between the two radii.
 						lineLength = lineLength / 2;
-						innerX = ((innerRadiusPercent + outerRadiusPercent) / 2.0f - halfLineLength) / 100.0f * outerRing * cos;
-						innerY = ((innerRadiusPercent + outerRadiusPercent) / 2.0f - halfLineLength) / 100.0f * outerRing * sin;
-						outerX = ((innerRadiusPercent + outerRadiusPercent) / 2.0f + halfLineLength) / 100.0f * outerRing * cos;
-						outerY = ((innerRadiusPercent + outerRadiusPercent) / 2.0f + halfLineLength) / 100.0f * outerRing * sin;
+						innerX = ((bandMiddle - halfLineLength)/ 100.0f) * outerRing * cos;
+						innerY = ((bandMiddle - halfLineLength)/ 100.0f) * outerRing * sin;
+						outerX = ((bandMiddle + halfLineLength)/ 100.0f) * outerRing * cos;
+						outerY = ((bandMiddle + halfLineLength)/ 100.0f) * outerRing * sin;
 						break;
 					case CircularVertAlign.Outer:
 						// The tick is anchored at the outer radius and extends inward.
