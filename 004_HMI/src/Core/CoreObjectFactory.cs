@@ -162,21 +162,21 @@ namespace HMI.Core
                 // find the drill down operator
                 int splitIndex = reference.LastIndexOf(')');
                 // Example: for "(@Part:a).b" the last ')' is at index 9, so nChar is 8 and
-                // reference1 is "@Part:a"; reference2 starts two past the ')', giving "b".
+                // innerReference is "@Part:a"; memberPath starts two past the ')', giving "b".
                 int nChar = splitIndex - 1;
-                string reference1 = reference.Substring(1, nChar);
-                string reference2 = reference.Substring(splitIndex + 2);
+                string innerReference = reference.Substring(1, nChar);
+                string memberPath = reference.Substring(splitIndex + 2);
 
                 // The recursion passes refType through, but every failure path below falls through
                 // and resets it to InvalidRef.
-                IValue firstRef = FindReferencedCoreValue(reference1, out refType, part);
+                IValue firstRef = FindReferencedCoreValue(innerReference, out refType, part);
                 if (firstRef != null && firstRef is CoreValueRef)
                 {
                     CoreValueRef coreValueRef = (CoreValueRef)firstRef;
                     if (coreValueRef.ReferencedObject is CoreStruct)
                     {
                         CoreStruct coreStruct = (CoreStruct)coreValueRef.ReferencedObject;
-                        CoreObject foundObject = coreStruct.FindObject(reference2);
+                        CoreObject foundObject = coreStruct.FindObject(memberPath);
                         if (foundObject is IValue)
                         {
                             return (IValue)foundObject;
@@ -185,7 +185,7 @@ namespace HMI.Core
                     else if (coreValueRef.ReferencedObject is Variable)
                     {
                         Variable variable = (Variable)coreValueRef.ReferencedObject;
-                        CoreObject foundObject = variable.coreStruct.FindObject(reference2);
+                        CoreObject foundObject = variable.coreStruct.FindObject(memberPath);
                         if (foundObject is IValue)
                         {
                             return (IValue)foundObject;
@@ -199,10 +199,10 @@ namespace HMI.Core
                 reference = reference.Substring(1);             // Skip the '@'
 
                 // The scope keeps its trailing colon, e.g. "Part:"; with no colon IndexOf gives -1
-                // and refType1 becomes the empty string, matching no case.
-                string refType1 = reference.Substring(0,reference.IndexOf(":")+1);
-                reference = reference.Substring(refType1.Length);
-                switch (refType1)
+                // and scope becomes the empty string, matching no case.
+                string scope = reference.Substring(0,reference.IndexOf(":")+1);
+                reference = reference.Substring(scope.Length);
+                switch (scope)
                 {
                     case "Part:":
                         if (part != null)
@@ -237,12 +237,12 @@ namespace HMI.Core
                 // find the drill down operator
                 int splitIndex = reference.LastIndexOf(')');
                 int nChar = splitIndex - 1;
-                // Same split as the value version: "(#Part:a).b" gives reference1 "#Part:a" and
-                // reference2 "b".
-                string reference1 = reference.Substring(1, nChar);
-                string reference2 = reference.Substring(splitIndex + 2);
+                // Same split as the value version: "(#Part:a).b" gives innerReference "#Part:a" and
+                // memberPath "b".
+                string innerReference = reference.Substring(1, nChar);
+                string memberPath = reference.Substring(splitIndex + 2);
 
-                CoreObject firstRef = FindReferencedCoreObject(reference1, out refType, part);
+                CoreObject firstRef = FindReferencedCoreObject(innerReference, out refType, part);
                 // The inner result must itself be a CoreValueRef for the drill-down to proceed;
                 // any other object makes the whole reference fail.
                 if (firstRef != null && firstRef is CoreValueRef)
@@ -251,13 +251,13 @@ namespace HMI.Core
                     if (coreValueRef.ReferencedObject is CoreStruct)
                     {
                         CoreStruct coreStruct = (CoreStruct)coreValueRef.ReferencedObject;
-                        CoreObject foundObject = coreStruct.FindObject(reference2);
+                        CoreObject foundObject = coreStruct.FindObject(memberPath);
                         return foundObject;
                     }
                     else if (coreValueRef.ReferencedObject is Variable)
                     {
                         Variable variable = (Variable)coreValueRef.ReferencedObject;
-                        CoreObject foundObject = variable.coreStruct.FindObject(reference2);
+                        CoreObject foundObject = variable.coreStruct.FindObject(memberPath);
                         return foundObject;
                     }
                 }
@@ -267,9 +267,9 @@ namespace HMI.Core
                 // Drops the leading '#'.
                 reference = reference.Substring(1);             // Skip the '#'
 
-                string refType1 = reference.Substring(0, reference.IndexOf(":") + 1);
-                reference = reference.Substring(refType1.Length);
-                switch (refType1)
+                string scope = reference.Substring(0, reference.IndexOf(":") + 1);
+                reference = reference.Substring(scope.Length);
+                switch (scope)
                 {
                     case "Part:":
                         if (part != null)
@@ -334,7 +334,6 @@ namespace HMI.Core
 				{
                     if (isTypedArray)
                     {
-                        string objArrayName = objectName;
                         // Typed arrays carry their whole content as one text node, parsed by the
                         // element type.
                         requestedValueStr = r.Value;
@@ -344,38 +343,38 @@ namespace HMI.Core
                         {
                             case "Float":
                                 float[] floatArray = Util.ParseFloatArray(requestedValueStr);
-                                CoreArray floatCoreArray = new CoreArray(objArrayName);
+                                CoreArray floatCoreArray = new CoreArray(objectName);
                                 floatCoreArray.AppendFloatValues(floatArray);
                                 coreObject = floatCoreArray;
                                 break;
                             case "Double":
                                 double[] doubleArray = Util.ParseDoubleArray(requestedValueStr);
-                                CoreArray doubleCoreArray = new CoreArray(objArrayName);
+                                CoreArray doubleCoreArray = new CoreArray(objectName);
                                 doubleCoreArray.AppendDoubleValues(doubleArray);
                                 coreObject = doubleCoreArray;
                                 break;
                             case "Bool":
                                 bool[] boolArray = Util.ParseBoolArray(requestedValueStr);
-                                CoreArray boolCoreArray = new CoreArray(objArrayName);
+                                CoreArray boolCoreArray = new CoreArray(objectName);
                                 boolCoreArray.AppendBoolValues(boolArray);
                                 coreObject = boolCoreArray;
                                 break;
                             case "Int":
                                 int[] intArray = Util.ParseIntArray(requestedValueStr);
-                                CoreArray intCoreArray = new CoreArray(objArrayName);
+                                CoreArray intCoreArray = new CoreArray(objectName);
                                 intCoreArray.AppendIntValues(intArray);
                                 coreObject = intCoreArray;
                                 break;
                             case "Long":
                                 long[] longArray = Util.ParseLongArray(requestedValueStr);
-                                CoreArray longCoreArray = new CoreArray(objArrayName);
+                                CoreArray longCoreArray = new CoreArray(objectName);
                                 longCoreArray.AppendLongValues(longArray);
                                 coreObject = longCoreArray;
                                 break;
                             case "Color":
                                 // Colors are stored as integers parsed from hex text.
                                 int[] colorArray = Util.ParseHexIntArray(requestedValueStr);
-                                CoreArray colorCoreArray = new CoreArray(objArrayName);
+                                CoreArray colorCoreArray = new CoreArray(objectName);
                                 colorCoreArray.AppendIntValues(colorArray);
                                 coreObject = colorCoreArray;
                                 break;
@@ -386,16 +385,14 @@ namespace HMI.Core
                         // below.
                         return coreObject;
                     }
-                    string theArrayName = objectName;
-                    CoreArray coreArray = new CoreArray(theArrayName);
+                    CoreArray coreArray = new CoreArray(objectName);
                     ParseArrayElements(r, coreArray);
                     return coreArray;
 				}
 				else
 				{
-					string objNam = objectName;
-					Trace.Info("Creating CoreObject: name=" + objNam + " type=" + typeName);
-                    CoreStruct coreStruct = new CoreStruct(objNam, typeName);
+					Trace.Info("Creating CoreObject: name=" + objectName + " type=" + typeName);
+                    CoreStruct coreStruct = new CoreStruct(objectName, typeName);
 
                     // A part struct is pushed while its members parse, so Part: references inside
                     // it resolve against the innermost enclosing part.

@@ -239,9 +239,8 @@ namespace HMI.Views {
             CoreObject layout = GetLayout(this.coreStruct);
 
             if (layout != null && layout is CoreStruct) {
-                CoreStruct temp = (CoreStruct)layout;
                 Trace.Debug ("Creating layout params for " + this.coreStruct.Name);
-                this.layoutParams = LayoutFactory.CreateLayoutParameters (temp);
+                this.layoutParams = LayoutFactory.CreateLayoutParameters ((CoreStruct)layout);
             }
         }
 

@@ -118,16 +118,13 @@ namespace HMI.Views
             }
             else
             {
-                Color = MakeCGolorFromInt(coreValueColor.SolidColor);
+                Color = MakeColorFromInt(coreValueColor.SolidColor);
             }
         }
 
         protected Color[] MakeGradient(CoreValueColor coreValueColor)
         {
-            Color[] temp = new Color[coreValueColor.GradientColors.Length];
-            for (int i = 0; i < coreValueColor.GradientColors.Length; i++)
-                temp[i] = MakeCGolorFromInt(coreValueColor.GradientColors[i]);
-            Color[] grad = MakeCGColorArrayFromInts(coreValueColor.GradientColors);
+            Color[] grad = MakeColorArrayFromInts(coreValueColor.GradientColors);
 
             StartPoint = new PointF(coreValueColor.GradientStart[0], coreValueColor.GradientStart[1]);
             // Only a linear gradient has an end point, and so an angle.
@@ -146,7 +143,7 @@ namespace HMI.Views
             return grad;
         }
 
-        public static Color MakeCGolorFromInt(int color)
+        public static Color MakeColorFromInt(int color)
         {
             float a = (color & 0xFF000000L) >> 24;
             float r = (color & 0x00FF0000) >> 16;
@@ -156,12 +153,12 @@ namespace HMI.Views
             return result;
         }
 
-        public static Color[] MakeCGColorArrayFromInts(int[] colors)
+        public static Color[] MakeColorArrayFromInts(int[] colors)
         {
             Color[] result = new Color[colors.Length];
             for (int colorIndex = 0; colorIndex < colors.Length; ++colorIndex)
             {
-                result[colorIndex] = MakeCGolorFromInt(colors[colorIndex]);
+                result[colorIndex] = MakeColorFromInt(colors[colorIndex]);
             }
             return result;
         }

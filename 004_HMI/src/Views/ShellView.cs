@@ -82,16 +82,16 @@ namespace HMI.Views
                 float centerY = height / 2;
 
                 GraphicsPath gp = new GraphicsPath();
-                float WX = width / 2;
-                float IR = (innerRadiusPercent / 100) * WX;
-                float OAngle1 = (float)Math.Asin(borderWidth / WX) * 180 / (float)Math.PI;
-                float IAngle1 = (float)Math.Asin(borderWidth / (IR + borderWidth)) * 180 / (float)Math.PI;
+                float outerRadius = width / 2;
+                float innerRadius = (innerRadiusPercent / 100) * outerRadius;
+                float outerBorderAngle = (float)Math.Asin(borderWidth / outerRadius) * 180 / (float)Math.PI;
+                float innerBorderAngle = (float)Math.Asin(borderWidth / (innerRadius + borderWidth)) * 180 / (float)Math.PI;
 
-                float HSweep = (360 - sweepAngle) % 360;
-                float x1 = (float)(borderWidth / Math.Sin((double)(Util.DegreesToRadians(HSweep / 2))));
+                float gapSweep = (360 - sweepAngle) % 360;
+                float gapCornerDistance = (float)(borderWidth / Math.Sin(Util.DegreesToRadians(gapSweep / 2)));
                 // A shape that cannot be built at this size is drawn as a full circle for this draw
                 // only, so the arc comes back once the shell is large enough.
-                if (borderWidth > WX || ((x1 > WX) && sweepAngle > 180) || (IR + borderWidth > WX))
+                if (borderWidth > outerRadius || ((gapCornerDistance > outerRadius) && sweepAngle > 180) || (innerRadius + borderWidth > outerRadius))
                 {
                     if (fillPaint != null)
                         g.FillEllipse(fillPaint, new RectangleF(0, 0, width, height));
@@ -103,31 +103,31 @@ namespace HMI.Views
                     isFullCircle = false;
 
                     RectangleF rec = new RectangleF(0, 0, width, height);
-                    float HstartAngle = startAngle - HSweep / 2;
-                    float xx = Util.DegreesToRadians(HstartAngle);
-                    gp.AddArc(rec, startAngle - OAngle1, sweepAngle + (OAngle1 * 2));
-                    RectangleF rec1;
-                    if (borderWidth > IR + borderWidth)//particular case (can't make it with the arc)
+                    float gapMiddleAngle = startAngle - gapSweep / 2;
+                    float gapMiddleRadians = Util.DegreesToRadians(gapMiddleAngle);
+                    gp.AddArc(rec, startAngle - outerBorderAngle, sweepAngle + (outerBorderAngle * 2));
+                    RectangleF innerRect;
+                    if (borderWidth > innerRadius + borderWidth)//particular case (can't make it with the arc)
                     {
-                        gp.AddLine(gp.GetLastPoint(), new PointF((float) (centerX + Math.Cos(xx) * borderWidth), (float)(centerY + Math.Sin(xx) * borderWidth)));
+                        gp.AddLine(gp.GetLastPoint(), new PointF((float) (centerX + Math.Cos(gapMiddleRadians) * borderWidth), (float)(centerY + Math.Sin(gapMiddleRadians) * borderWidth)));
 
                     }
-                    else if (x1 >= IR + borderWidth && sweepAngle > 180)//particular case (can't make it with the arc)
+                    else if (gapCornerDistance >= innerRadius + borderWidth && sweepAngle > 180)//particular case (can't make it with the arc)
                     {
-                        gp.AddLine(gp.GetLastPoint(), new PointF((float)(centerX + Math.Cos(xx) * x1), (float)(centerY + Math.Sin(xx) * x1)));
+                        gp.AddLine(gp.GetLastPoint(), new PointF((float)(centerX + Math.Cos(gapMiddleRadians) * gapCornerDistance), (float)(centerY + Math.Sin(gapMiddleRadians) * gapCornerDistance)));
                     }
                     else
                     {
-                        rec1 = new RectangleF(centerX - (IR + borderWidth), centerY - (IR + borderWidth), (IR * 2) + (borderWidth * 2), 2 * (IR + borderWidth));
-                        gp.AddArc(rec1, startAngle + sweepAngle + IAngle1, 360 - (sweepAngle) - (IAngle1 * 2));
+                        innerRect = new RectangleF(centerX - (innerRadius + borderWidth), centerY - (innerRadius + borderWidth), (innerRadius * 2) + (borderWidth * 2), 2 * (innerRadius + borderWidth));
+                        gp.AddArc(innerRect, startAngle + sweepAngle + innerBorderAngle, 360 - (sweepAngle) - (innerBorderAngle * 2));
                     }
                     gp.CloseFigure();
                     if (fillPaint != null)
                         g.FillPath(fillPaint, gp);
                     if (strokePaint != null)
                         g.DrawPath(strokePaint, gp);
-                    float rrr = borderWidth / WX;
-                    if (Math.Abs(rrr) > 1)
+                    float borderRatio = borderWidth / outerRadius;
+                    if (Math.Abs(borderRatio) > 1)
                     {
                         if (fillPaint != null)
                             using (Pen pen = new Pen(fillPaint))

@@ -226,7 +226,7 @@ namespace HMI.Views
 						{
 						case VertAlign.Top:
 							float markerY = my.ValueAsFloat();
-							double amount = thumbHeight - trackHeight + (double)markerY;
+							double amount = thumbHeight - trackHeight + markerY;
 							layout.SetMemberStringValue("Y", "T+" + amount);
 							break;
 						case VertAlign.Middle:
@@ -234,7 +234,7 @@ namespace HMI.Views
 							break;
 						case VertAlign.Bottom:
 							float trackY = ih.ValueAsFloat() - my.ValueAsFloat() - mh.ValueAsFloat();
-							amount = thumbHeight - trackHeight + (double)trackY;
+							amount = thumbHeight - trackHeight + trackY;
 							layout.SetMemberStringValue("Y", "B-" + amount);
 							break;
 						}
@@ -256,7 +256,7 @@ namespace HMI.Views
 						{
 						case HorizAlign.Left:
 							float markerX = cx.ValueAsFloat();
-							double amount = thumbHeight - trackHeight + (double)markerX;
+							double amount = thumbHeight - trackHeight + markerX;
 							layout.SetMemberStringValue("X", "L+" + amount);
 							break;
 						case HorizAlign.Center:
@@ -264,7 +264,7 @@ namespace HMI.Views
 							break;
 						case HorizAlign.Right:
 							float trackX = iw.ValueAsFloat() - cx.ValueAsFloat() - cw.ValueAsFloat();
-							amount = thumbHeight - trackHeight + (double)trackX;
+							amount = thumbHeight - trackHeight + trackX;
 							layout.SetMemberStringValue("X", "R-" + amount);
 							break;
 						}
