@@ -42,25 +42,24 @@ namespace CYTANOR
 		/// <returns>true if succeed, otherwise false</returns>
 		public bool ImportFile(string strFileName)
 		{
-			string curLine = strFileName;
 			// Everything after the last '.' is taken as the format, compared case-insensitively
 			// below, so "x.l5k" and "X.L5K" are both accepted.
-			string strFormat = curLine.Substring(curLine.LastIndexOf(".") + 1);
+			string strFormat = strFileName.Substring(strFileName.LastIndexOf(".") + 1);
 			int preIndex, index;
 			string strName;
 			// The workspace takes its name from the file only when it holds no tags yet, so a
 			// second import keeps the first name. Example: "C:\\dir\\Line1.L5K" gives "Line1".
 			if (m_DriverStorage.TagCount == 0)
 			{//if the workspace is empty, extract the file name as workspace name
-				preIndex = curLine.LastIndexOfAny(new char[] { '\\', Path.DirectorySeparatorChar }) + 1;
-				index = curLine.LastIndexOf(".") - preIndex;
-				strName = index < 0 ? curLine.Substring(preIndex) : curLine.Substring(preIndex, index);
+				preIndex = strFileName.LastIndexOfAny(new char[] { '\\', Path.DirectorySeparatorChar }) + 1;
+				index = strFileName.LastIndexOf(".") - preIndex;
+				strName = index < 0 ? strFileName.Substring(preIndex) : strFileName.Substring(preIndex, index);
 				m_DriverStorage.Name = strName;
 			}
 			bool bRes = true;
 			if (string.Compare(strFormat, "L5K", true) == 0)
 			{
-				bRes = ImportL5K(curLine);
+				bRes = ImportL5K(strFileName);
 			}
 			else
 				bRes = false;
@@ -316,7 +315,7 @@ namespace CYTANOR
 						// types are retried here until no more can be added.
 						if(curLine == "TAG")
 						{//insure Import of all custom data types here 
-							dataTypeList = RetryFailedDatatType(dataTypeList, true, ref dataTypeImportCount);
+							dataTypeList = RetryFailedDataType(dataTypeList, true, ref dataTypeImportCount);
 							section = FILE_SECTION.TAGS;
 							continue;
 						}
@@ -333,7 +332,7 @@ namespace CYTANOR
 						}
 						if(curLine == "TAG")
 						{//insure Import of all custom data types here 
-							dataTypeList = RetryFailedDatatType(dataTypeList, true, ref dataTypeImportCount);
+							dataTypeList = RetryFailedDataType(dataTypeList, true, ref dataTypeImportCount);
 							section = FILE_SECTION.TAGS;
 							continue;
 						}
@@ -441,19 +440,19 @@ namespace CYTANOR
 									m_DriverStorage.ScopeList.Add(curScope);
 								}
 							}
-							bool bExize = false;
+							bool bExists = false;
 							foreach (string strScopeName in curScope.Names)
 							{
 								if (strScopeName == strProgramName)
 								{
-									bExize = true;
+									bExists = true;
 									break;
 								}
 								curScopeIndex ++;
 							}
 							// A program already known keeps its existing index; only a new name is
 							// appended, and it gets the index counted past all existing names.
-							if (bExize)
+							if (bExists)
 							{
 								continue;
 							}
@@ -954,7 +953,7 @@ namespace CYTANOR
 			}
 			return aliasCount;
 		}
-		private ArrayList RetryFailedDatatType(ArrayList failedStructList, bool bFromRSLogix, ref int addCount)
+		private ArrayList RetryFailedDataType(ArrayList failedStructList, bool bFromRSLogix, ref int addCount)
 		{
 			// Each pass adds whatever types now have all members defined; recursion continues
 			// while a pass made progress, so it ends once a pass adds nothing. Internal type names
@@ -983,7 +982,7 @@ namespace CYTANOR
             }
 			if(failedCount != failedStructListNew.Count)
 			{
-				failedStructListNew = RetryFailedDatatType(failedStructListNew, bFromRSLogix, ref addCount);
+				failedStructListNew = RetryFailedDataType(failedStructListNew, bFromRSLogix, ref addCount);
 			}
 			return failedStructListNew;
 		}
