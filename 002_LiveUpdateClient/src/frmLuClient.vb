@@ -1167,9 +1167,7 @@ Error_Handler:
     Private Sub btnSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSettings.Click
 
         Try
-            Dim myASPNETProcess As System.Diagnostics.Process
-
-            myASPNETProcess = System.Diagnostics.Process.Start(IO.Path.Combine(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory"), "luSettings", "LiveUpdateSettings.exe"))
+            System.Diagnostics.Process.Start(IO.Path.Combine(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory"), "luSettings", "LiveUpdateSettings.exe"))
 
         Catch ex As Exception
 
@@ -1228,9 +1226,7 @@ Error_Handler:
     Private Sub openWithAssignedApp(ByVal strFile As String)
 
         Try
-            Dim myASPNETProcess As System.Diagnostics.Process
-
-            myASPNETProcess = System.Diagnostics.Process.Start(strFile)
+            System.Diagnostics.Process.Start(strFile)
         Catch ex As Exception
             MessageBox.Show(ex.Message, LU_ERROR_MSG)
         End Try

@@ -62,26 +62,25 @@ Module modLuAnimateForm
             Case windowAnimationEffect.DIM_FORM
                 iFlag = iFlag + AW_BLEND
         End Select
-        ' 8 is AW_VER_NEGATIVE, 4 is AW_VER_POSITIVE, 1 is AW_HOR_POSITIVE and 2 is
-        ' AW_HOR_NEGATIVE. Diagonals add one of each, for example NO = 8 + 1 = 9. Direction is
-        ' ignored with AW_CENTER or AW_BLEND.
+        ' Diagonals add one vertical and one horizontal flag, for example NO = AW_VER_NEGATIVE +
+        ' AW_HOR_POSITIVE. Direction is ignored with AW_CENTER or AW_BLEND.
         Select Case direction
             Case windowAnimationDirection.N
-                iFlag = iFlag + 8
+                iFlag = iFlag + AW_VER_NEGATIVE
             Case windowAnimationDirection.NO
-                iFlag = iFlag + 8 + 1
+                iFlag = iFlag + AW_VER_NEGATIVE + AW_HOR_POSITIVE
             Case windowAnimationDirection.O
-                iFlag = iFlag + 1
+                iFlag = iFlag + AW_HOR_POSITIVE
             Case windowAnimationDirection.SO
-                iFlag = iFlag + 4 + 1
+                iFlag = iFlag + AW_VER_POSITIVE + AW_HOR_POSITIVE
             Case windowAnimationDirection.S
-                iFlag = iFlag + 4
+                iFlag = iFlag + AW_VER_POSITIVE
             Case windowAnimationDirection.SW
-                iFlag = iFlag + 4 + 2
+                iFlag = iFlag + AW_VER_POSITIVE + AW_HOR_NEGATIVE
             Case windowAnimationDirection.W
-                iFlag = iFlag + 2
+                iFlag = iFlag + AW_HOR_NEGATIVE
             Case windowAnimationDirection.NW
-                iFlag = iFlag + 8 + 2
+                iFlag = iFlag + AW_VER_NEGATIVE + AW_HOR_NEGATIVE
         End Select
         ' Blocks for about duration_ms until the animation ends.
         AnimateWindow(window.Handle.ToInt32(), duration_ms, iFlag)
