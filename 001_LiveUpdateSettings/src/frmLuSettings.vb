@@ -341,7 +341,7 @@ catchException:
             lFrequenzyValue = CType(iFrequenzPicker.Value * IIf(DEVELOPER_MODE, LU_SEC_PER_DAY, LU_SEC_PER_WEEK), Long)
         ElseIf cmbFrequenzUnits.SelectedIndex = 3 Then
             ' Index 3 exists only in developer mode, where it means weeks.
-            lFrequenzyValue = Convert.ToInt64(iFrequenzPicker.Value * 3600 * 24 * 7)
+            lFrequenzyValue = Convert.ToInt64(iFrequenzPicker.Value * LU_SEC_PER_WEEK)
         End If
 
         ' The message appears only when the value differs from the one loaded in init. The value
@@ -473,7 +473,7 @@ catchException:
     ''' </summary>
     Private Sub openWithAssignedApp(ByVal strFile As String)
         Try
-            Dim proc As Process = Process.Start(strFile)
+            Process.Start(strFile)
         Catch ex As Exception
             MessageBox.Show(ex.Message, LU_ERROR_MSG)
         End Try
@@ -500,15 +500,14 @@ catchException:
     Private Sub luFillInstalledSWList()
         On Error GoTo catchException
         Dim xmlFiles As ArrayList = getAllXMLConfigFiles()
-        Dim tmpFile, strServiceName, strFileName, strLastInstalledVersion As String
+        Dim strServiceName, strFileName, strLastInstalledVersion As String
         Dim iListCount As Integer = 0
         modLuXML.init()
         Me.lstSwUnderLUControll.Items.Clear()
         For Each strFileName In xmlFiles
-            tmpFile = strFileName
             ' The test runs on the file name, so a folder name containing the prefix does not match.
-            If IO.Path.GetFileName(tmpFile).ToLower.IndexOf(LU_SETTINGS_FILENAME_PREFIX.ToLower) >= 0 Then
-                XMLReader(tmpFile)
+            If IO.Path.GetFileName(strFileName).ToLower.IndexOf(LU_SETTINGS_FILENAME_PREFIX.ToLower) >= 0 Then
+                XMLReader(strFileName)
             End If
         Next strFileName
         For Each strServiceName In getNameList()
@@ -538,9 +537,7 @@ catchException:
         Dim baseDir As String = txtConfigDir.Text
         Me.OpenFileDialog1.Filter = LU_SETTINGS_FILENAME_FILTER
         If Me.OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-            Dim tmpString As String = OpenFileDialog1.FileName
-            splitFileName = tmpString.Split(New Char() {CType("\", Char), Path.DirectorySeparatorChar})
-            splitFileName.GetValue(splitFileName.Length - 1)
+            splitFileName = OpenFileDialog1.FileName.Split(New Char() {CType("\", Char), Path.DirectorySeparatorChar})
             XMLFilePath = baseDir & "\" & CStr(splitFileName.GetValue(splitFileName.Length - 1))
             If My.Computer.FileSystem.FileExists(XMLFilePath) Then
                 ' Only "No" cancels, and the copy then overwrites the existing file.
@@ -583,7 +580,7 @@ catchException:
     ''' The help file path is the application directory, the subfolder luSettings, a fixed prefix,
     ''' "_", the stored language code and ".chm", for example "..._DE.chm".
     ''' </summary>
-    Private Sub btnHelp_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
+    Private Sub btnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         On Error GoTo catchException
         Dim localeStr As Object = getApplicationLanguage()
         openWithAssignedApp(regRead("HKEY_LOCAL_MACHINE\SOFTWARE\Zallanex Electric\LiveUpdate\ApplicationDirectory") & _
@@ -594,7 +591,7 @@ catchException:
                                                         System.Reflection.MethodInfo.GetCurrentMethod().Name))
     End Sub
 
-    Private Sub btnResetNotificationDate_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetNotificationDate.Click
+    Private Sub btnResetNotificationDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnResetNotificationDate.Click
         On Error GoTo catchException
         ' The time is stored in the date format of the current culture. Reading it back shows the
         ' value exactly as stored.
@@ -697,7 +694,7 @@ catchException:
         ' 60 s change nothing.
         On Error GoTo catchException
             ' Set min until hour
-        If lFrequence >= 60 And lFrequence < 3600 Then
+        If lFrequence >= LU_SEC_PER_MINUTE And lFrequence < LU_SEC_PER_HOUR Then
             If Not DEVELOPER_MODE Then
                 ' The unit is selected before the number so that the range set by
                 ' cmbFrequenzUnits_SelectedIndexChanged is in place. A Value outside Minimum or
@@ -709,16 +706,16 @@ catchException:
                 iFrequenzPicker.Value = CType(lFrequence / LU_SEC_PER_MINUTE, Decimal)
             End If
             ' Set hours until days 
-        ElseIf lFrequence >= 3600 And lFrequence < 86400 Then
+        ElseIf lFrequence >= LU_SEC_PER_HOUR And lFrequence < LU_SEC_PER_DAY Then
             cmbFrequenzUnits.SelectedIndex = CType(IIf(DEVELOPER_MODE, 1, 0), Integer)
             iFrequenzPicker.Value = CType(IIf(DEVELOPER_MODE, lFrequence / LU_SEC_PER_HOUR, _
                                         IIf(lFrequence / LU_SEC_PER_HOUR < 8, 8, lFrequence / LU_SEC_PER_HOUR)), Decimal)
             ' Set days until weeks
-        ElseIf lFrequence >= 86400 And lFrequence < 604800 Then
+        ElseIf lFrequence >= LU_SEC_PER_DAY And lFrequence < LU_SEC_PER_WEEK Then
             cmbFrequenzUnits.SelectedIndex = CType(IIf(DEVELOPER_MODE, 2, 1), Integer)
             iFrequenzPicker.Value = CType(lFrequence / LU_SEC_PER_DAY, Decimal)
             ' set weeks
-        ElseIf lFrequence >= 604800 Then
+        ElseIf lFrequence >= LU_SEC_PER_WEEK Then
             cmbFrequenzUnits.SelectedIndex = CType(IIf(DEVELOPER_MODE, 3, 2), Integer)
             ' More than 4 weeks (2419200 s) is above the picker maximum of 4, so the assignment
             ' throws and the handler only logs it.

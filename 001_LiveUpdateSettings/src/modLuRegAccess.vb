@@ -120,7 +120,6 @@ ErrExit:
     ''' <returns>the found value or an empty string if the value does not exist</returns>
     Public Function regRead(ByVal path As String) As String
         On Error GoTo ErrExit
-        On Error GoTo ErrExit
 
         ' This is a late-bound WScript.Shell call. A path ending in a backslash reads the key's
         ' default value; otherwise the last segment is the value name.
