@@ -59,21 +59,21 @@ namespace HMI.Core {
             } else {
                 return "<Invalid Color>";
             }
-            string startends = start + ":" + end;
+            string gradientText = start + ":" + end;
             int i;
             for (i = 0; i < GradientColors.Length; i++) {
                 if (i > 0)
-                    startends += ",";
-                startends += "0x" + GradientColors[i].ToString("X8");
+                    gradientText += ",";
+                gradientText += "0x" + GradientColors[i].ToString("X8");
             }
-            startends += "|";
+            gradientText += "|";
             for (i = 0; i < GradientPositions.Length; i++) {
                 if (i > 0)
-                    startends += ",";
+                    gradientText += ",";
                 // Positions are written as plain floats, the form the parser reads back.
-                startends += Invariant(GradientPositions[i]);
+                gradientText += Invariant(GradientPositions[i]);
             }
-            return startends;
+            return gradientText;
         }
         private static string Invariant(float f) { return f.ToString(System.Globalization.CultureInfo.InvariantCulture); }
         public override int ValueAsInt() { return SolidColor; }
@@ -123,8 +123,7 @@ namespace HMI.Core {
                 SolidColor = System.Convert.ToInt32(colorStr, 16);
                 return true;
             } else if (colorStr.StartsWith("#")) {
-                string tmp = colorStr.Substring(1);
-                SolidColor = System.Convert.ToInt32(tmp, 16);
+                SolidColor = System.Convert.ToInt32(colorStr.Substring(1), 16);
                 return true;
             } else {
                 HMI.Utils.GradientType gradientType;
